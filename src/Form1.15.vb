@@ -1,0 +1,968 @@
+Imports Microsoft.Office.Interop
+Imports System.Runtime.InteropServices.Marshal
+Imports System.Threading
+Imports System.IO
+imports system
+Imports System.Windows.Forms
+Imports System.Diagnostics
+Imports System.Runtime.InteropServices
+Imports System.Net.WebProxy
+Imports System.Net.WebRequest
+Imports System.Net.Dns
+Imports System.Net.Mail
+Imports System.Net.Mime
+Imports System.Xml
+Imports System.Data.OleDb
+Imports Google.GData.Client
+Imports Google.GData.Contacts
+Imports Google.GData.Extensions
+Imports WindowsApplication1.Form1
+Imports WindowsApplication1.CGmailContacts
+Imports WindowsApplication1.CWebDialogCallback
+Imports WindowsApplication1.CSettings
+Imports Microsoft.Win32
+
+
+
+
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+
+    Dim cliid As String
+    Dim cliscrt As String
+    Dim Fg_Sync As Integer
+    Dim GoG As String
+    Dim ouc As String
+    Dim typ As String
+
+    Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Button7 As System.Windows.Forms.Button
+    Friend WithEvents CheckBox4 As System.Windows.Forms.CheckBox
+    Friend WithEvents ComboBox6 As System.Windows.Forms.ComboBox
+    Friend WithEvents TextBox14 As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox13 As System.Windows.Forms.TextBox
+
+    ''' <summary>
+    ''' Looks up a loaded Outlook contact by name. nme6a, nme6b and nme6c hold first, middle and
+    ''' last names, and ecn7 holds the EntryID for the same index, so all four arrays must stay the
+    ''' same length and order. A name part passed as Nothing only matches an entry whose part is
+    ''' also Nothing. Returns Nothing when no entry matches.
+    ''' </summary>
+    Public Function CheckCn(ByVal first As String, ByVal middle As String, ByVal last As String, ByVal ns As Outlook.NameSpace) As Outlook.ContactItem
+
+        Dim ev As Boolean
+        Dim rec1 As Boolean
+        Dim rec2 As Boolean
+        Dim rec3 As Boolean
+        Dim srnk As Integer
+        Dim rnk As Integer
+        Dim res As Outlook.ContactItem
+
+
+        srnk = 0
+        rec1 = Not first Is Nothing
+        rec2 = Not middle Is Nothing
+        rec3 = Not last Is Nothing
+        srnk = 0
+        ev = False
+
+
+
+        ' Every rejected candidate sets srnk to rnk + 1, so the search start only moves forward
+        ' and the loop ends once IndexOf returns -1.
+        While True
+            If rec1 = True Then
+                ' The first name is the search key whenever it is given. Middle and last are then
+                ' checked on the entry found.
+                rnk = Array.IndexOf(nme6a, first, srnk)
+                If rnk > -1 Then
+                    If rec2 = True Then
+                        If nme6b(rnk) = middle Then
+                            If rec3 = True Then
+                                If nme6c(rnk) = last Then
+                                    ev = True
+                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    Exit While
+                                Else
+                                    srnk = rnk + 1
+                                    Continue While
+                                End If
+                            Else
+                                ' No last name was given, so the candidate must have no last name
+                                ' either.
+                                If nme6c(rnk) Is Nothing Then
+                                    ev = True
+                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    Exit While
+                                Else
+                                    srnk = rnk + 1
+                                    Continue While
+                                End If
+                            End If
+                        Else
+                            srnk = rnk + 1
+                            Continue While
+                        End If
+                    Else
+                        ' No middle name was given, so only entries without one can match.
+                        If nme6b(rnk) Is Nothing Then
+                            If rec3 = True Then
+                                If nme6c(rnk) = last Then
+                                    ev = True
+                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    Exit While
+                                Else
+                                    srnk = rnk + 1
+                                    Continue While
+                                End If
+                            Else
+                                If nme6c(rnk) Is Nothing Then
+                                    ev = True
+                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    Exit While
+                                Else
+                                    srnk = rnk + 1
+                                    Continue While
+                                End If
+
+                            End If
+                        Else
+                            srnk = rnk + 1
+                            Continue While
+
+                        End If
+                    End If
+                Else
+                    ev = False
+                    Exit While
+
+                End If
+            ElseIf rec2 = True Then
+                ' The middle name is the key only when there is no first name, and the candidate
+                ' must also lack a first name.
+                rnk = Array.IndexOf(nme6b, middle, srnk)
+                If rnk > -1 Then
+                    If nme6a(rnk) Is Nothing Then
+                        If rec3 = True Then
+                            If nme6c(rnk) = last Then
+                                ev = True
+                                res = ns.GetItemFromID(ecn7(rnk))
+                                Exit While
+                            Else
+                                srnk = rnk + 1
+                                Continue While
+                            End If
+                        Else
+                            If nme6c(rnk) Is Nothing Then
+                                ev = True
+                                res = ns.GetItemFromID(ecn7(rnk))
+                                Exit While
+                            Else
+                                srnk = rnk + 1
+                                Continue While
+                            End If
+                        End If
+                        Exit While
+                    Else
+                        srnk = rnk + 1
+                        Continue While
+                    End If
+                Else
+                    ev = False
+
+                    Exit While
+                End If
+            Else
+                ' This branch runs only when first and middle are both Nothing. If last is Nothing
+                ' too, IndexOf finds the first entry with no last name, rec3 is False, and the
+                ' loop exits with res still Nothing.
+                rnk = Array.IndexOf(nme6c, last, srnk)
+                If rnk > -1 Then
+                    If (nme6a(rnk) Is Nothing) And (nme6b(rnk) Is Nothing) Then
+                        If rec3 = True Then
+                            If nme6c(rnk) = last Then
+                                ev = True
+                                res = ns.GetItemFromID(ecn7(rnk))
+                            Else
+                                srnk = rnk + 1
+                                Continue While
+                            End If
+                        End If
+                        Exit While
+                    Else
+                        srnk = rnk + 1
+                        Continue While
+                    End If
+                Else
+                    ev = False
+                    Exit While
+                End If
+            End If
+        End While
+
+        ' Nothing here means no match. GetItemFromID runs only for a matched entry.
+        Return res
+    End Function
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        SaveSchedinfo()
+        MessageBox.Show("Settings Saved")
+        LoadSchedinfo()
+    End Sub
+    ''' <summary>
+    ''' Writes every schedule and folder setting to SchedInfo.xml. LoadSchedinfo reads the elements
+    ''' back by child position, not by name, so the append order below is part of the file format.
+    ''' </summary>
+    Public Sub SaveSchedinfo()
+
+        ' Saving is refused while "All Contacts" is the selected folder, and the file is left
+        ' untouched.
+        If ComboBox1.Text = "All Contacts" Then
+            MessageBox.Show("Cant Save Settings.All Contacts folder is not allowed for saving.Choose another folder and try!", "Choose Another Folder and try", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
+        Else
+            Dim foldr As String
+            Dim foldr2 As String
+            Dim fold1 As String
+            Dim fold2 As String
+
+            Dim xmlobj As New XmlDocument
+            Dim xmlnode1 As XmlNode
+            Dim xmlel, xmlel2, xmlel3, xmlel4, xmlel5, xmlel6, xmlel7, xmlel8, xmlel9, xmlel10, xmlel11, xmlel12, xmlel13, xmlel14, xmlel15, xmlel16, xmlel17, xmlel18, xmlel19, xmlelfr As XmlElement
+            Dim xmltxt, xmltx, xmltxt2, xmltx2, xmltxt3, xmltxt4, xmltxt5, xmltxt56, xmltxt6, xmltx6, xmltxt7, xmltxtcliid, xmltxtclisecrt, xmltxtgfrs, xmltxtgfrs2 As XmlText
+            xmlnode1 = xmlobj.CreateNode(XmlNodeType.XmlDeclaration, "", "")
+            xmlobj.AppendChild(xmlnode1)
+
+            xmlelfr = xmlobj.CreateElement("", "Schedinfo", "")
+
+            xmlel2 = xmlobj.CreateElement("", "EnableSchedule", "")
+
+            xmlel = xmlobj.CreateElement("", "Interval", "")
+            xmlel3 = xmlobj.CreateElement("", "SyncType", "")
+            xmlel4 = xmlobj.CreateElement("", "OutlookFolder", "")
+            xmlel5 = xmlobj.CreateElement("", "OutlookFolderid", "")
+
+            xmltxt2 = xmlobj.CreateTextNode(CheckBox1.Checked.ToString)
+            xmltx2 = xmlobj.CreateTextNode(TextBox3.Text)
+
+            xmlel6 = xmlobj.CreateElement("", "EnableBaloonTip", "")
+            Dim xmltxt9 As XmlText
+            xmltxt9 = xmlobj.CreateTextNode(CheckBox3.Checked.ToString)
+            xmlel7 = xmlobj.CreateElement("", "OutlookCateg", "")
+            xmlel8 = xmlobj.CreateElement("", "GoogleGrps", "")
+
+            xmlel9 = xmlobj.CreateElement("", "Filas", "")
+            xmlel10 = xmlobj.CreateElement("", "Gog", "")
+            xmlel11 = xmlobj.CreateElement("", "Ouc", "")
+            Dim xmltxt10 As XmlText
+            Dim xmltxt11 As XmlText
+            Dim xmltxt12 As XmlText
+            xmltxt10 = xmlobj.CreateTextNode(CheckBox5.Checked.ToString)
+            xmltxt11 = xmlobj.CreateTextNode(CheckBox2.Checked.ToString)
+            xmltxt12 = xmlobj.CreateTextNode(CheckBox4.Checked.ToString)
+            xmlel12 = xmlobj.CreateElement("", "Clientid", "")
+            xmlel13 = xmlobj.CreateElement("", "ClientSecret", "")
+            xmltxtcliid = xmlobj.CreateTextNode(TextBox13.Text)
+            xmltxtclisecrt = xmlobj.CreateTextNode(TextBox14.Text)
+            If (Not ComboBox4.Text Is Nothing) And ComboBox4.Text <> "" Then
+                xmltxtgfrs = xmlobj.CreateTextNode(ComboBox4.SelectedItem.ToString)
+            Else
+                xmltxtgfrs = xmlobj.CreateTextNode("")
+            End If
+
+            If (Not ComboBox3.Text Is Nothing) And ComboBox3.Text <> "" Then
+                xmltxtgfrs2 = xmlobj.CreateTextNode(ComboBox3.SelectedItem.ToString)
+            Else
+                xmltxtgfrs2 = xmlobj.CreateTextNode("")
+            End If
+
+            ' These two strings are compared literally in LoadSchedinfo and Timer1_Tick.
+            If RadioButton1.Checked = True Then
+                xmltxt3 = xmlobj.CreateTextNode("ContactsToGmail")
+            ElseIf RadioButton2.Checked = True Then
+                xmltxt3 = xmlobj.CreateTextNode("GmailToContacts")
+
+            End If
+
+            xmltxt4 = xmlobj.CreateTextNode(ComboBox1.Text)
+            xmltxt5 = xmlobj.CreateTextNode(ComboBox2.Text)
+
+            xmlel15 = xmlobj.CreateElement("", "OutlookFolder2", "")
+            xmlel16 = xmlobj.CreateElement("", "OutlookFolderid2", "")
+            xmltxt56 = xmlobj.CreateTextNode(ComboBox5.Text)
+            xmltxt7 = xmlobj.CreateTextNode(ComboBox6.Text)
+
+
+            xmlel17 = xmlobj.CreateElement("", "outlookFlders", "")
+            xmlel18 = xmlobj.CreateElement("", "Foldersid", "")
+
+            ' A list is stored as one text node joined with "<br/>". As a text node it is escaped
+            ' in the XML, and on load the text is split on "<br/>" again. An item that itself
+            ' contains "<br/>" would come back as several items.
+            foldr = ""
+            For i As Integer = 0 To ComboBox1.Items.Count - 1
+                If foldr <> "" Then
+                    foldr = foldr & "<br/>" & ComboBox1.Items(i).ToString
+                Else
+                    foldr = ComboBox1.Items(i).ToString
+                End If
+            Next
+
+            xmltxt = xmlobj.CreateTextNode(foldr)
+
+            foldr2 = ""
+            For i As Integer = 0 To ComboBox2.Items.Count - 1
+                If foldr2 <> "" Then
+                    foldr2 = foldr2 & "<br/>" & ComboBox2.Items(i).ToString
+                Else
+                    foldr2 = ComboBox2.Items(i).ToString
+                End If
+            Next
+
+            xmltx = xmlobj.CreateTextNode(foldr2)
+
+            xmlel19 = xmlobj.CreateElement("", "outlookFlders1", "")
+            xmlel14 = xmlobj.CreateElement("", "Foldersid1", "")
+
+            fold1 = ""
+            For i As Integer = 0 To ComboBox5.Items.Count - 1
+                If fold1 <> "" Then
+                    fold1 = fold1 & "<br/>" & ComboBox5.Items(i).ToString
+                Else
+                    fold1 = ComboBox5.Items(i).ToString
+                End If
+            Next
+
+            xmltxt6 = xmlobj.CreateTextNode(fold1)
+
+            fold2 = ""
+            For i As Integer = 0 To ComboBox6.Items.Count - 1
+                If fold2 <> "" Then
+                    fold2 = fold2 & "<br/>" & ComboBox6.Items(i).ToString
+                Else
+                    fold2 = ComboBox6.Items(i).ToString
+                End If
+            Next
+
+            xmltx6 = xmlobj.CreateTextNode(fold2)
+
+            ' The resulting child order is: 0 EnableSchedule, 1 Interval, 2 SyncType, 3
+            ' OutlookFolder, 4 OutlookFolderid, 5 EnableBaloonTip, 6 OutlookCateg, 7 GoogleGrps, 8
+            ' Filas, 9 Gog, 10 Ouc, 11 OutlookFolder2, 12 OutlookFolderid2, 13 outlookFlders, 14
+            ' Foldersid, 15 outlookFlders1, 16 Foldersid1, 17 ClientSecret, 18 Clientid.
+            xmlelfr.AppendChild(xmlel2)
+            xmlel2.AppendChild(xmltxt2)
+
+
+            xmlelfr.AppendChild(xmlel)
+            xmlel.AppendChild(xmltx2)
+            xmlel3.AppendChild(xmltxt3)
+
+            xmlelfr.AppendChild(xmlel3)
+            xmlelfr.AppendChild(xmlel4)
+            xmlel4.AppendChild(xmltxt4)
+
+            xmlelfr.AppendChild(xmlel5)
+            xmlel5.AppendChild(xmltxt5)
+
+            xmlelfr.AppendChild(xmlel6)
+            xmlel6.AppendChild(xmltxt9)
+
+            xmlelfr.AppendChild(xmlel7)
+            xmlel7.AppendChild(xmltxt10)
+
+            xmlelfr.AppendChild(xmlel8)
+            xmlel8.AppendChild(xmltxt11)
+
+            xmlelfr.AppendChild(xmlel9)
+            xmlel9.AppendChild(xmltxt12)
+
+            xmlelfr.AppendChild(xmlel10)
+            xmlel10.AppendChild(xmltxtgfrs)
+
+            xmlelfr.AppendChild(xmlel11)
+            xmlel11.AppendChild(xmltxtgfrs2)
+
+
+            ''''outlook folders2
+            xmlelfr.AppendChild(xmlel15)
+            xmlel15.AppendChild(xmltxt56)
+
+            xmlelfr.AppendChild(xmlel16)
+
+            xmlel16.AppendChild(xmltxt7)
+            '''////////////outlook folders2
+
+            xmlelfr.AppendChild(xmlel17)
+            xmlel17.AppendChild(xmltxt)
+
+            xmlelfr.AppendChild(xmlel18)
+            xmlel18.AppendChild(xmltx)
+
+            xmlelfr.AppendChild(xmlel19)
+            xmlel19.AppendChild(xmltxt6)
+
+            xmlelfr.AppendChild(xmlel14)
+            xmlel14.AppendChild(xmltx6)
+
+            ' ClientSecret is appended before Clientid, and LoadSchedinfo reads them as children
+            ' 17 and 18 in that order.
+            xmlelfr.AppendChild(xmlel13)
+            xmlel13.AppendChild(xmltxtclisecrt)
+
+            xmlelfr.AppendChild(xmlel12)
+            xmlel12.AppendChild(xmltxtcliid)
+
+
+            xmlobj.AppendChild(xmlelfr)
+
+            ' The same path expression is used by File.Exists and Load in LoadSchedinfo. All three
+            ' must stay identical.
+            xmlobj.Save(Application.UserAppDataPath & "\\SchedInfo.xml")
+
+        End If
+    End Sub
+    ''' <summary>
+    ''' Restores the form from SchedInfo.xml by child index, following the order set in
+    ''' SaveSchedinfo. When the file is missing, only TextBox3 is disabled.
+    ''' </summary>
+    Public Sub LoadSchedinfo()
+        ' A missing Schedinfo element, or a file with fewer children, yields Nothing from the node
+        ' list indexer. The resulting NullReferenceException ends loading silently, and everything
+        ' assigned before that point is kept.
+        Try
+            If System.IO.File.Exists(Application.UserAppDataPath & "\\SchedInfo.xml") Then
+                Dim OutFoldr() As String
+                Dim OutFoldr2() As String
+
+                Dim Sync_Interval As String
+                Dim xmlobj As New XmlDocument()
+                Dim xmlnodinflst As XmlNodeList
+                Dim binksyncs As String
+                Dim vlsn As String
+                Dim filas As String
+                Dim doxas As String
+                Dim ouc2 As String
+                Dim gog2 As String
+                xmlobj.Load(Application.UserAppDataPath & "\\SchedInfo.xml")
+                xmlnodinflst = xmlobj.GetElementsByTagName("Schedinfo")
+
+                ' Child 0 is EnableSchedule and child 1 is Interval, so Sync_Interval holds the
+                ' on/off flag and binksyncs holds the interval text.
+                Sync_Interval = xmlnodinflst(0).ChildNodes(0).InnerText
+                binksyncs = xmlnodinflst(0).ChildNodes(1).InnerText
+                typ = xmlnodinflst(0).ChildNodes(2).InnerText
+                FoldO = xmlnodinflst(0).ChildNodes(3).InnerText
+                Foldi = xmlnodinflst(0).ChildNodes(4).InnerText
+
+                ' Children 11 and 12 are OutlookFolder2 and OutlookFolderid2.
+                FoldO2 = xmlnodinflst(0).ChildNodes(11).InnerText
+                Foldi2 = xmlnodinflst(0).ChildNodes(12).InnerText
+
+                Dim ts1 As String
+                ts1 = ""
+
+                If typ = "ContactsToGmail" Then
+                    RadioButton1.Checked = True
+                ElseIf typ = "GmailToContacts" Then
+                    RadioButton2.Checked = True
+
+                End If
+
+                ' Boolean.ToString wrote "True", so any other text, including an empty one, counts
+                ' as off.
+                If Sync_Interval = "True" Then
+                    CheckBox1.Checked = True
+                    If typ = "ContactsToGmail" Then
+
+                        ts1 = "Synchronize Outlook Contacts to Gmail" & vbCr
+                        RadioButton1.Checked = True
+                    ElseIf typ = "GmailToContacts" Then
+
+                        ts1 = "Synchronize Gmail Contacts to Outlook" & vbCr
+
+                        RadioButton2.Checked = True
+
+                    End If
+                    ts1 = ts1 & FoldO
+                    Label12.Text = ts1
+                Else
+                    CheckBox1.Checked = False
+                    Label12.Text = ""
+                End If
+                filas = xmlnodinflst(0).ChildNodes(5).InnerText
+
+
+                If filas = "True" Then
+
+                    CheckBox3.Checked = True
+                Else
+                    CheckBox3.Checked = False
+                End If
+                If CheckBox1.Checked Then
+                    TextBox3.Enabled = True
+                Else
+                    TextBox3.Enabled = False
+                End If
+                TextBox3.Text = binksyncs
+
+
+                If CheckBox1.Checked Then
+                    Timer1.Enabled = True
+                    ' The countdown starts at the interval as hours, e.g. an interval of "2" shows
+                    ' "2:00". Timer1_Tick and ChangeTime then count it down.
+                    Label11.Text = binksyncs & ":00"
+                Else
+                    Timer1.Enabled = False
+                    Label11.Text = ""
+                End If
+
+                ouc2 = xmlnodinflst(0).ChildNodes(13).InnerText
+
+                ' Split with CompareMethod.Text matches "<br/>" case-insensitively. An empty saved
+                ' list gives a one-element array holding "", so the combo gets one empty item.
+                OutFoldr = Split(ouc2, "<br/>", -1, CompareMethod.Text)
+
+                gog2 = xmlnodinflst(0).ChildNodes(14).InnerText
+                OutFoldr2 = Split(gog2, "<br/>", -1, CompareMethod.Text)
+                Dim rekts As String
+                Dim rekts1 As String
+                ComboBox1.Items.Clear()
+
+                For Each rekts In OutFoldr
+                    ComboBox1.Items.Add(rekts)
+
+                Next
+                ComboBox2.Items.Clear()
+                For Each rekts1 In OutFoldr2
+
+                    ComboBox2.Items.Add(rekts1)
+                Next
+
+
+                Dim ouc4 As String
+                Dim gog4 As String
+                ouc4 = xmlnodinflst(0).ChildNodes(15).InnerText
+                gog4 = xmlnodinflst(0).ChildNodes(16).InnerText
+                OutFoldr = Split(ouc4, "<br/>", -1, CompareMethod.Text)
+                OutFoldr2 = Split(gog4, "<br/>", -1, CompareMethod.Text)
+
+                Dim rekts4 As String
+                Dim rekts5 As String
+                ComboBox5.Items.Clear()
+
+
+                For Each rekts4 In OutFoldr
+                    ComboBox5.Items.Add(rekts4)
+
+                Next
+                ComboBox6.Items.Clear()
+                For Each rekts5 In OutFoldr2
+
+                    ComboBox6.Items.Add(rekts5)
+                Next
+
+                ' Child 17 is ClientSecret and child 18 is Clientid, matching the save order.
+                cliscrt = xmlnodinflst(0).ChildNodes(17).InnerText
+                cliid = xmlnodinflst(0).ChildNodes(18).InnerText
+                TextBox13.Text = cliid
+                TextBox14.Text = cliscrt
+
+
+                doxas = xmlnodinflst(0).ChildNodes(6).InnerText
+                vlsn = xmlnodinflst(0).ChildNodes(7).InnerText
+                ' filas is reused here for child 8 (Filas), after its earlier use for child 5.
+                filas = xmlnodinflst(0).ChildNodes(8).InnerText
+
+                GoG = xmlnodinflst(0).ChildNodes(9).InnerText
+                ouc = xmlnodinflst(0).ChildNodes(10).InnerText
+
+
+                If doxas = "True" Then
+
+                    CheckBox5.Checked = True
+                Else
+                    CheckBox5.Checked = False
+                End If
+                If vlsn = "True" Then
+
+                    CheckBox2.Checked = True
+                Else
+                    CheckBox2.Checked = False
+
+
+                End If
+                If filas = "True" Then
+
+                    CheckBox4.Checked = True
+                Else
+                    CheckBox4.Checked = False
+
+
+                End If
+            Else
+                TextBox3.Enabled = False
+
+
+            End If
+            ' FoldO and Foldi are set only after a file has loaded. IndexOf returns -1 for a name
+            ' no longer in the list, and that clears the selection.
+            If FoldO Is Nothing = False And Foldi Is Nothing = False Then
+
+                ComboBox1.SelectedIndex = ComboBox1.Items.IndexOf(FoldO)
+            End If
+            If FoldO2 Is Nothing = False And Foldi2 Is Nothing = False Then
+
+                ComboBox5.SelectedIndex = ComboBox5.Items.IndexOf(FoldO2)
+            End If
+
+        Catch ex As NullReferenceException
+
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Opens the log in append mode, so entries accumulate across runs. Now.ToString follows the
+    ''' current culture's date format.
+    ''' </summary>
+    Public Sub WriteErrorLog(ByVal Err As String)
+        Dim sw As StreamWriter = New StreamWriter(Application.UserAppDataPath & "\\Errors.Log", True)
+        sw.WriteLine(Now.ToString & "  " & Err)
+        sw.Close()
+
+
+    End Sub
+    ''' <summary>
+    ''' Label11 doubles as the countdown state in "H:MM" form. Each tick takes one minute off until
+    ''' it reads "00:00", and then a sync runs. An empty label means the schedule is off.
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+
+        ' A label not in "H:MM" form, such as "Scheduled Synchronizing ...", makes ChangeTime
+        ' throw. The empty Catch leaves the label unchanged, so the countdown stays stopped until
+        ' LoadSchedinfo rewrites it.
+        If (Label11.Text <> "00:00") Then
+            Try
+                If (Label11.Text <> "") Then
+                    ChangeTime()
+                End If
+            Catch ex As Exception
+
+
+            End Try
+
+
+        Else
+            Label11.Text = "Scheduled Synchronizing ..."
+
+            If typ = "ContactsToGmail" Then
+                RadioButton1.Checked = True
+            ElseIf typ = "GmailToContacts" Then
+                RadioButton2.Checked = True
+
+            End If
+            ' A scheduled run can start before any folder list has been loaded, so the list is
+            ' built first.
+            If ComboBox1.Items.Count = 0 Then
+                GetAllOutlookContactFolders(ComboBox1, ComboBox2)
+            End If
+
+            For i = 0 To ComboBox1.Items.Count - 1
+                If ComboBox1.Items(i).ToString = FoldO Then
+                    ComboBox1.SelectedIndex = i
+
+                End If
+
+            Next
+
+            ' If the saved folder name is not in the list, the first entry is used.
+            If ComboBox1.Text = "" Then
+                ComboBox1.SelectedIndex = 0
+            End If
+
+            Fg_Sync = 1
+
+            ' The run stops without syncing when group or category filtering is on but nothing is
+            ' chosen.
+            If CheckBox2.Checked = True Then
+                If ComboBox4.Text Is Nothing = False And ComboBox4.Text <> "" Then
+
+                Else
+                    Label4.Text = "Select a Gmail group to sync or Deselect Gmail Groups checkbox ..."
+
+                    Refresh2()
+
+                    Exit Sub
+
+                End If
+
+            End If
+            If CheckBox5.Checked = True Then
+                If ComboBox3.Text Is Nothing = False And ComboBox3.Text <> "" Then
+
+                Else
+                    Label4.Text = "Select a Outlook Category to sync or Deselect Outlook Categories checkbox ..."
+
+                    Refresh2()
+                    Exit Sub
+
+                End If
+
+            End If
+
+            ' LoadSchedinfo afterwards resets Label11 to the interval, which restarts the
+            ' countdown.
+            Sync()
+
+            LoadSchedinfo()
+            Fg_Sync = 0
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Subtracts one minute from Label11, borrowing from the hour at zero. For example, "01:00"
+    ''' becomes "00:59" and "10:05" becomes "10:04". Both parts are zero-padded to two digits.
+    ''' </summary>
+    Public Sub ChangeTime()
+        Dim hour As Integer
+        Dim xm As String
+        Dim minut As Integer
+
+        Dim a As String = Label11.Text
+        Dim b As String() = a.Split(":")
+        ' The string-to-Integer conversion throws on non-numeric text, and a label without ":"
+        ' throws at b(1).
+        hour = b(0)
+        minut = b(1)
+
+
+
+        If minut = 0 Then
+
+            minut = 59
+
+            hour = hour - 1
+        Else
+            minut = minut - 1
+
+
+        End If
+
+        xm = hour.ToString
+        If hour < 10 Then
+
+            xm = "0" & xm
+
+        End If
+        xm = xm & ":"
+        If minut < 10 Then
+
+            xm = xm & "0"
+
+        End If
+        xm = xm & minut.ToString
+
+        Label11.Text = xm
+    End Sub
+
+    Private Sub button21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+    End Sub
+
+    Private Sub CheckBox1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
+        If CheckBox1.Checked = True Then
+            TextBox3.Enabled = True
+
+            Timer1.Enabled = True
+        Else
+            TextBox3.Enabled = False
+            Timer1.Enabled = True
+
+        End If
+    End Sub
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        Try
+            If System.IO.File.Exists(Application.UserAppDataPath & "\\Errors.Log") Then
+                System.Diagnostics.Process.Start(Application.UserAppDataPath & "\\Errors.Log")
+
+            Else
+
+                MessageBox.Show("Error Log not yet Created...")
+
+            End If
+        Catch ex As SystemException
+
+            MessageBox.Show("Error Log not yet Created...")
+
+            Exit Sub
+
+        End Try
+
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        ' One Outlook.Application is kept in app and reused across clicks.
+        If app Is Nothing Then
+            app = New Outlook.Application()
+        End If
+
+
+        Dim objNs As Outlook.NameSpace
+        Try
+            objNs = app.GetNamespace("MAPI")
+
+        Catch oExp As System.Runtime.InteropServices.COMException
+            ' A COMException from the held instance is handled by creating a fresh Application and
+            ' retrying once.
+            app = New Outlook.Application()
+            objNs = app.GetNamespace("MAPI")
+        Catch ex As InvalidCastException
+
+            MessageBox.Show("Cant Get Namespace.Please try after repairing Outlook", "Namespace Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            WriteErrorLog("Error Fetching Folder : " & ex.Message)
+
+        End Try
+
+
+        Dim objFolder, objPFolder As Outlook.MAPIFolder
+
+        Try
+
+            ' PickFolder returns Nothing when the user cancels, and that case adds nothing.
+            objFolder = objNs.PickFolder
+            If Not (objFolder Is Nothing) Then
+
+                objPFolder = objFolder.Parent
+                If (objFolder.DefaultItemType = Outlook.OlItemType.olContactItem) Then
+
+                    ' ComboBox1 holds display names and ComboBox2 holds "EntryID,StoreID" at the
+                    ' same index. Both must always be added to, and cleared, together.
+                    ComboBox1.Items.Add(objFolder.Name & " in " & objPFolder.Name)
+                    ComboBox2.Items.Add(objFolder.EntryID & "," & objFolder.StoreID)
+                    ComboBox1.SelectedIndex = ComboBox1.Items.Count - 1
+
+                Else
+                    MessageBox.Show("Selected folder is not a Contact Folder.Select Contact Folder and try.", "Folder Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                End If
+            End If
+
+        Catch ex As SystemException
+
+            WriteErrorLog("Error Fetching Folder : " & ex.Message)
+
+            Exit Sub
+
+        End Try
+
+    End Sub
+
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        GetAllOutlookContacts()
+    End Sub
+
+    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged
+
+    End Sub
+
+    Private Sub RadioButton4_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+
+    End Sub
+
+    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+
+        GetAllOutlookContactFolders(ComboBox1, ComboBox2)
+        If ComboBox1.Items.Count > 1 Then
+            ComboBox1.SelectedIndex = 1
+
+        End If
+    End Sub
+
+
+    ''' <summary>
+    ''' Creates a minimized shortcut to TargetPath in the user's Startup folder.
+    ''' </summary>
+    Public Sub Create_ShortCut(ByVal TargetPath As String, ByVal ShortCutPath As String, ByVal ShortCutname As String, Optional ByVal WorkPath As String = "", Optional ByVal Window_Style As Integer = 0, Optional ByVal IconNum As Integer = 0)
+
+        Dim Shell As Object
+        Dim Shotcut As Object
+        Shell = CreateObject("WScript.Shell")
+        ' The ShortCutPath argument is always replaced here, so the value passed in has no effect.
+        ShortCutPath = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+        ' The file name must match the "Contacts Sync.lnk" checked by Remove_shortcut and ChkSkt.
+        Shotcut = Shell.CreateShortcut(ShortCutPath & "\" & ShortCutname & ".lnk")
+        Shotcut.TargetPath = TargetPath
+        Shotcut.WorkingDirectory = WorkPath
+        Shotcut.WindowStyle = 7 '7 = Min   3 = Max   4 = Normal
+        ' IconLocation takes the form "path,index".
+        Shotcut.IconLocation = TargetPath & "," & IconNum
+        Shotcut.Save() ' Save The New ShortCut .
+        Button7.Text = "Remove from Startup"
+        Button7.Update()
+
+    End Sub
+
+    Public Sub Remove_shortcut()
+
+        If System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\Contacts Sync.lnk") = True Then
+
+            System.IO.File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\Contacts Sync.lnk")
+        End If
+        Button7.Text = "Add to Startup"
+        Button7.Update()
+
+    End Sub
+
+    Public Sub ChkSkt()
+        If System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\Contacts Sync.lnk") = True Then
+            Button7.Text = "Remove from Startup"
+            Button7.Update()
+
+        Else
+            Button7.Text = "Add to Startup"
+            Button7.Update()
+        End If
+
+
+    End Sub
+
+    ''' <summary>
+    ''' The button caption is the only startup state, so these captions must match the ones set in
+    ''' Create_ShortCut, Remove_shortcut and ChkSkt.
+    ''' </summary>
+    Private Sub Button7_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
+        If Button7.Text = "Add to Startup" Then
+            Create_ShortCut(Application.ExecutablePath, "C:\", "Contacts Sync", Application.StartupPath, 0, 0)
+
+        Else
+            Remove_shortcut()
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Both files are saved before either is reloaded, so the form shows exactly what was written.
+    ''' </summary>
+    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
+
+
+        SaveGmailInfo()
+
+        SaveSchedinfo()
+
+        MessageBox.Show("Settings Saved")
+
+        LoadGmailInfo()
+
+        LoadSchedinfo()
+
+    End Sub
+
+End Class
