@@ -20,7 +20,7 @@ Partial Public Class Form1
     ''' Result text is appended per profile, starting with "Profile1 : ".
     ''' </summary>
     Private Rlt As String
-    Private Rfd As List(Of Google.Contacts.Contact)
+    Private Rfd As New List(Of Google.Contacts.Contact)
 
     Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
     Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip

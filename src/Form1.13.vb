@@ -8,14 +8,14 @@ Imports Google.GData.Contacts
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim O2PAram As OAuth2Parameters
+    Dim O2PAram As New OAuth2Parameters
     Dim Rs As RequestSettings
-    Dim ouconta1(,) As String
+    Dim ouconta1(9999, 42) As String
     Dim ary As Integer
-    Dim nme() As String
+    Dim nme(9999) As String
     Dim gcf As Boolean
-    Dim nme5() As String
-    Dim grptid() As String
+    Dim nme5(9999) As String
+    Dim grptid(9999) As String
     Dim delcnt As Integer
 
     ''' <summary>

@@ -13,8 +13,8 @@ Partial Public Class Form1
     Friend WithEvents LinkLabel1 As System.Windows.Forms.LinkLabel
     Friend WithEvents LinkLabel2 As System.Windows.Forms.LinkLabel
 
-    Dim nme1c() As String
-    Dim ecn3() As Contact
+    Dim nme1c(9999) As String
+    Dim ecn3(9999) As Contact
 
     Public Sub GetAllGmailContactsGrp()
 

@@ -8,11 +8,11 @@ Partial Public Class Form1
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
 
-    Dim ouconta(,) As String
-    Dim nme6a() As String
-    Dim nme6b() As String
-    Dim nme6c() As String
-    Dim ecn7() As String
+    Dim ouconta(9999, 42) As String
+    Dim nme6a(9999) As String
+    Dim nme6b(9999) As String
+    Dim nme6c(9999) As String
+    Dim ecn7(9999) As String
     Dim cnt As Integer
 
     ''' <summary>

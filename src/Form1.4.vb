@@ -14,6 +14,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Dim groupbox1_height As Integer
+    Dim groupbox2_height, groupbox3_height, groupbox4_height, groupbox5_height, groupbox6_height, groupbox7_height, groupbox8_height, groupbox9_height As Integer
     Dim FoldO As String
     Dim Foldi As String
     Dim FoldO2 As String

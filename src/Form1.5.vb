@@ -18,8 +18,8 @@ Partial Public Class Form1
     ''' contact, because a position found in a name array is used directly to pick the contact in
     ''' ecn2.
     ''' </summary>
-    Dim nme1(), nme1a(), nme1b() As String
-    Dim ecn2() As Contact
+    Dim nme1(9999), nme1a(9999), nme1b(9999) As String
+    Dim ecn2(9999) As Contact
 
     ''' <summary>
     ''' This writes one person to the contacts account. It updates the first entry whose given,

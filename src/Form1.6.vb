@@ -14,9 +14,9 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Dim cnt_Tote As Integer
-    Dim nme2() As String
-    Dim nme3() As String
-    Dim nme4() As String
+    Dim nme2(9999) As String
+    Dim nme3(9999) As String
+    Dim nme4(9999) As String
 
     ''' <summary>
     ''' Creates a new contact in the signed-in user's online address book unless one of its three
