@@ -49,7 +49,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub CheckBox6_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox6_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox6.CheckedChanged
 
         If CheckBox6.Checked = True Then
             GroupBox6.Enabled = True
@@ -276,7 +276,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Alternates between two tray icons on even and odd ticks, which makes the icon blink.
     ''' </summary>
-    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer2.Tick
         isda = isda + 1
         Dim res As New ResourceManager("WindowsApplication1.res", GetType(Form1).Assembly)
         If (isda Mod 2) = 0 Then
@@ -366,7 +366,7 @@ Partial Public Class Form1
 
     End Function
 
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
 
         Label4.Text = "Fetching Outlook Categories"
         Label4.Update()
@@ -451,7 +451,7 @@ Partial Public Class Form1
     ''' Runs once per start: it stops itself at the end. The two panels are disabled while the
     ''' fetches run so their selections cannot be changed mid-update.
     ''' </summary>
-    Private Sub Timer3_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer3_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer3.Tick
 
         GroupBox3.Enabled = False
         GroupBox9.Enabled = False
@@ -501,7 +501,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click
         ' A height of exactly 15 marks a collapsed panel. Expanding restores the stored height and
         ' turns AutoSize back on.
         If GroupBox1.Height = 15 Then
@@ -544,7 +544,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button13.Click
         If GroupBox2.Height = 15 Then
             GroupBox2.Height = groupbox2_height
             GroupBox2.AutoSize = True
@@ -558,7 +558,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button14.Click
         If GroupBox3.Height = 15 Then
             GroupBox3.Height = groupbox3_height
             GroupBox3.AutoSize = True
@@ -572,7 +572,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
         If GroupBox4.Height = 15 Then
             GroupBox4.Height = groupbox4_height
             GroupBox4.AutoSize = True
@@ -587,7 +587,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button16.Click
         If GroupBox9.Height = 15 Then
             GroupBox9.Height = groupbox9_height
             GroupBox9.AutoSize = True
@@ -628,7 +628,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub GroupBox9_Move(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GroupBox9_Move(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GroupBox9.Move
         Button16.Top = GroupBox9.Top - 6
     End Sub
 
@@ -653,7 +653,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button17.Click
         If GroupBox8.Height = 15 Then
             GroupBox8.Height = groupbox8_height
             GroupBox8.AutoSize = True
@@ -665,7 +665,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button18.Click
         If GroupBox7.Height = 15 Then
             GroupBox7.Height = groupbox7_height
             GroupBox7.AutoSize = True
@@ -677,7 +677,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button19.Click
         If GroupBox5.Height = 15 Then
             GroupBox5.AutoSize = True
             GroupBox5.Height = groupbox5_height
@@ -689,7 +689,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button20.Click
         If GroupBox6.Height = 15 Then
             GroupBox6.AutoSize = True
             GroupBox6.Height = groupbox6_height
@@ -701,14 +701,14 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub GroupBox5_Move(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GroupBox5_Move(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GroupBox5.Move
         Button19.Top = GroupBox5.Top - 6
         ' The proxy tab uses an 18 pixel gap between panels, where the first tab uses 6.
         GroupBox6.Top = GroupBox5.Height + GroupBox5.Top + 18
 
     End Sub
 
-    Private Sub GroupBox5_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GroupBox5_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GroupBox5.Resize
         GroupBox6.Top = GroupBox5.Height + GroupBox5.Top + 18
     End Sub
 
@@ -748,7 +748,7 @@ Partial Public Class Form1
     ''' Collapses every panel to the 15 pixel marker, so each toggle button shows "+". AutoSize goes
     ''' off first, because otherwise the panel would size itself back to its content.
     ''' </summary>
-    Private Sub Button22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button22.Click
         Dim w = GroupBox1.Width
         GroupBox1.AutoSize = False
         GroupBox2.AutoSize = False
@@ -796,7 +796,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button23.Click
         GroupBox1.AutoSize = True
         GroupBox2.AutoSize = True
         GroupBox3.AutoSize = True
@@ -830,7 +830,7 @@ Partial Public Class Form1
         GetAllOutlookContacts()
     End Sub
 
-    Private Sub ComboBox5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ComboBox5_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox5.SelectedIndexChanged
         ' ComboBox5 shows folder names and ComboBox6 holds "EntryID,StoreID" at the same index.
         ' Items must always be added to both in the same order.
         ComboBox6.SelectedIndex = ComboBox5.SelectedIndex
@@ -838,13 +838,13 @@ Partial Public Class Form1
 
 
 
-    Private Sub button21_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub button21_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles button21.Click
         Process.Start(Application.StartupPath + "\\help.htm")
 
     End Sub
 
 
-    Private Sub Button24_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button24_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button24.Click
         SaveGmailInfo()
         SaveSchedinfo()
         MessageBox.Show("Settings Saved")
@@ -853,7 +853,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button27.Click
         If app Is Nothing Then
             app = New Outlook.Application
         End If
@@ -906,7 +906,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button26.Click
 
         GetAllOutlookContactFolders(ComboBox5, ComboBox6)
 
@@ -919,7 +919,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub GroupBox10_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GroupBox10_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GroupBox10.Resize
 
         GroupBox11.Top = GroupBox10.Height + GroupBox10.Top + 6
 
