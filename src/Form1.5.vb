@@ -12,7 +12,7 @@ Partial Public Class Form1
     ''' </summary>
     Dim cr As ContactsRequest
     Dim cnt_run As Integer
-    Dim p_nm As String
+    Dim p_nm As String = " "
     ''' <summary>
     ''' These arrays are parallel to each other and to ecn2. Index k of each must describe the same
     ''' contact, because a position found in a name array is used directly to pick the contact in

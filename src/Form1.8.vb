@@ -1488,8 +1488,7 @@ Partial Public Class Form1
                 ' sent. An exception anywhere above skips them.
                 cnt_run = cnt_run + 1
                 CNT_OK = CNT_OK + 1
-                ' fnm0 is fixed at a single space. When p_nm differs from it, CNT_OK is raised a
-                ' second time for this record.
+                ' fnm0 and p_nm are both a single space, so a matched record is counted once.
                 If fnm0 <> p_nm Then
                     CNT_OK = CNT_OK + 1
                 End If

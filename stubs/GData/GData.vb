@@ -316,20 +316,24 @@ Namespace Google.Contacts
         Friend Sub Save()
             Dim root As New XElement("Account", New XAttribute("NextId", nextId))
             For Each g In Groups
-                Using w = root.CreateWriter()
-                    GroupXml.Serialize(w, g)
-                End Using
+                root.Add(ToXml(GroupXml, g))
             Next
             For Each c In Contacts
-                Using w = root.CreateWriter()
-                    ContactXml.Serialize(w, c)
-                End Using
+                root.Add(ToXml(ContactXml, c))
             Next
             For Each p In Photos
                 root.Add(New XElement("Photo", New XAttribute("Id", p.Key), p.Value))
             Next
             root.Save(path)
         End Sub
+
+        Private Shared Function ToXml(ByVal serializer As XmlSerializer, ByVal entry As Object) As XElement
+            Dim doc As New XDocument
+            Using w = doc.CreateWriter()
+                serializer.Serialize(w, entry)
+            End Using
+            Return doc.Root
+        End Function
 
         ' A group membership written with the group's self URI (https, /full/) is kept as its Id.
         Friend Shared Function GroupId(ByVal href As String) As String

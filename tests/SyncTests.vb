@@ -1,0 +1,91 @@
+Imports System.Xml.Linq
+Imports Google.Contacts
+Imports Google.GData.Extensions
+
+Public Class SyncTests
+
+    Const Mobile As String = "http://schemas.google.com/g/2005#mobile"
+
+    Shared Sub WriteOutlook(ByVal ParamArray contacts As XElement())
+        Dim store = <Outlook>
+                        <Category>Friends</Category>
+                        <Folder Name="Personal Folders" Type="0" EntryID="P0" StoreID="S1">
+                            <Folder Name="Contacts" Type="2" EntryID="P1" Default="true"><%= contacts %></Folder>
+                        </Folder>
+                    </Outlook>
+        store.Save(Environment.GetEnvironmentVariable("OUTLOOK_STORE"))
+    End Sub
+
+    Shared Function OutlookContacts() As List(Of XElement)
+        Return XDocument.Load(Environment.GetEnvironmentVariable("OUTLOOK_STORE")).Descendants("Contact").ToList()
+    End Function
+
+    Shared Function GmailContact(ByVal first As String, ByVal last As String, ByVal phone As String) As Contact
+        Dim c As New Contact
+        c.Name.FullName = first & " " & last
+        c.Name.GivenName = first
+        c.Name.FamilyName = last
+        c.Phonenumbers.Add(New PhoneNumber With {.Value = phone, .Rel = Mobile})
+        Return c
+    End Function
+
+    ''' <summary>Signs in, loads the default folders (Contacts is chosen) and synchronizes.</summary>
+    Shared Function Synchronize(ByVal form As WindowsApplication1.Form1, ByVal outlookIsMaster As Boolean) As String
+        If form.ComboBox1.Items.Count = 0 Then
+            GoogleTests.SignIn(form, "ann@example.com")
+            Click(form.Button1)
+        End If
+        form.RadioButton1.Checked = outlookIsMaster
+        form.RadioButton2.Checked = Not outlookIsMaster
+        Click(form.Button6)
+        Return form.Label4.Text
+    End Function
+
+    <Fact>
+    Public Sub OutlookIsMasterUpdatesAndAddsGmailContacts()
+        Reset()
+        WriteOutlook(<Contact EntryID="E1" FirstName="Ann" LastName="Lee" FullName="Ann Lee" MobileTelephoneNumber="555-2000"/>,
+                     <Contact EntryID="E2" FirstName="Bob" LastName="Stone" FullName="Bob Stone" Email1Address="bob@example.com" HomeFaxNumber="555-7001" BusinessFaxNumber="555-7002"/>,
+                     <Contact EntryID="E3" Email1Address="solo@example.com"/>,
+                     <Contact EntryID="E4" CompanyName="Acme Ltd"/>)
+        Dim gmail = GoogleTests.Account("ann@example.com")
+        gmail.Insert(Nothing, GmailContact("Ann", "Lee", "555-1000"))
+        Dim form = Start()
+
+        Assert.Contains("4 contacts synchronized", Synchronize(form, True))
+
+        Dim all = gmail.GetContacts().Entries
+        Assert.Equal(4, all.Count)
+        Assert.Equal("555-2000", all.Single(Function(c) c.Name.GivenName = "Ann").Phonenumbers.Single().Value)
+        Dim bob = all.Single(Function(c) c.Name.GivenName = "Bob")
+        Assert.Equal("bob@example.com", bob.Emails(0).Address)
+        Assert.Equal("555-7001", bob.Phonenumbers.Single(Function(p) p.Rel.EndsWith("#home_fax")).Value)
+        Assert.Equal("555-7002", bob.Phonenumbers.Single(Function(p) p.Rel.EndsWith("#work_fax")).Value)
+        Assert.Contains(all, Function(c) c.Emails.Count = 1 AndAlso c.Emails(0).Address = "solo@example.com")
+        Assert.Contains(all, Function(c) c.Organizations.Count = 1 AndAlso c.Organizations(0).Name = "Acme Ltd")
+
+        Synchronize(form, True)
+        Assert.Equal(4, gmail.GetContacts().Entries.Count)
+    End Sub
+
+    <Fact>
+    Public Sub GmailIsMasterUpdatesAndAddsOutlookContacts()
+        Reset()
+        WriteOutlook(<Contact EntryID="E1" FirstName="Ann" LastName="Lee" FullName="Ann Lee" MobileTelephoneNumber="555-1000"/>)
+        Dim gmail = GoogleTests.Account("ann@example.com")
+        gmail.Insert(Nothing, GmailContact("Ann", "Lee", "555-2000"))
+        gmail.Insert(Nothing, GmailContact("Carl", "Moss", "555-3000"))
+        Dim form = Start()
+
+        Assert.Contains("2 contacts synchronized", Synchronize(form, False))
+
+        Dim all = OutlookContacts()
+        Assert.Equal(2, all.Count)
+        Assert.Equal("555-2000", all.Single(Function(c) c.@FirstName = "Ann").@MobileTelephoneNumber)
+        Assert.Equal("555-3000", all.Single(Function(c) c.@FirstName = "Carl").@MobileTelephoneNumber)
+
+        Synchronize(form, False)
+        Assert.Equal(2, OutlookContacts().Count)
+    End Sub
+
+End Class
