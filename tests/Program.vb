@@ -53,6 +53,11 @@ Module Program
         Return shown
     End Function
 
+    Public Sub Tick(ByVal timer As Timer)
+        GetType(Timer).GetMethod("OnTick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(timer, {EventArgs.Empty})
+        Application.DoEvents()
+    End Sub
+
     Public Function Field(ByVal form As Object, ByVal name As String) As Object
         Return form.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(form)
     End Function

@@ -88,4 +88,56 @@ Public Class SyncTests
         Assert.Equal(2, OutlookContacts().Count)
     End Sub
 
+    <Fact>
+    Public Sub OptionsGroupCategoryAndFileAs()
+        Reset()
+        WriteOutlook(<Contact EntryID="E1" FirstName="Ann" LastName="Lee" FullName="Ann Lee" FileAs="Lee, Ann" Categories="Friends"/>,
+                     <Contact EntryID="E2" FirstName="Bob" LastName="Stone" FullName="Bob Stone" FileAs="Stone, Bob" Categories="Work"/>)
+        Dim gmail = GoogleTests.Account("ann@example.com")
+        gmail.Insert(Nothing, New Group With {.Title = "Family"})
+        Dim form = Start()
+        GoogleTests.SignIn(form, "ann@example.com")
+        Click(form.Button1)
+        form.GetGroups()
+        Click(form.Button10)
+        form.CheckBox2.Checked = True
+        form.ComboBox4.SelectedIndex = form.ComboBox4.Items.IndexOf("Family")
+        form.CheckBox5.Checked = True
+        form.ComboBox3.SelectedIndex = form.ComboBox3.Items.IndexOf("Friends")
+        form.CheckBox4.Checked = True
+
+        Synchronize(form, True)
+
+        Dim ann = gmail.GetContacts().Entries.Single()
+        Assert.Equal("Lee, Ann", ann.Name.FullName)
+        Assert.Equal(gmail.GetGroups().Entries.Single().Id, ann.GroupMembership.Single().HRef)
+
+        ' A checked box with nothing chosen is refused.
+        form.ComboBox3.SelectedIndex = 0
+        Assert.Contains(Click(form.Button6), Function(m) m.Contains("Select a Outlook Category"))
+    End Sub
+
+    <Fact>
+    Public Sub CountdownReachingZeroRunsAScheduledSync()
+        Reset()
+        WriteOutlook(<Contact EntryID="E1" FirstName="Ann" LastName="Lee" FullName="Ann Lee"/>)
+        Dim form = Start()
+        GoogleTests.SignIn(form, "ann@example.com")
+        Click(form.Button1)
+        form.RadioButton1.Checked = True
+        form.CheckBox1.Checked = True
+        form.TextBox3.Text = "1"
+        Click(form.Button5)
+        Assert.Equal("1:00", form.Label11.Text)
+
+        form.Label11.Text = "00:01"
+        Tick(form.Timer1)
+        Assert.Equal("00:00", form.Label11.Text)
+        Tick(form.Timer1)
+
+        Assert.Equal("Ann Lee", GoogleTests.Account("ann@example.com").GetContacts().Entries.Single().Name.FullName)
+        Assert.Contains("1 contacts synchronized", form.Label4.Text)
+        Assert.Equal("1:00", form.Label11.Text)
+    End Sub
+
 End Class
