@@ -78,6 +78,7 @@ Partial Public Class Form1
     ''' TextBox9.
     ''' </summary>
     Private Sub Button34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button34.Click
+        ' Before any sync has chosen a profile, the code signs profile 1 in.
         If runtes = 0 Then
             runtes = 1
         End If
