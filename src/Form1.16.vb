@@ -436,7 +436,20 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
+
+        Label4.Text = "Fetching Google Groups"
+        Label4.Update()
+        GetGroups()
+        If GoG IsNot Nothing Then
+            If ComboBox4.Items.IndexOf(GoG) > 0 Then
+                ComboBox4.SelectedIndex = ComboBox4.Items.IndexOf(GoG)
+            End If
+
+        End If
+        ComboBox4.Update()
+        Label4.Text = ""
+        Label4.Update()
 
     End Sub
 
@@ -698,6 +711,28 @@ Partial Public Class Form1
             GroupBox6.AutoSize = False
             GroupBox6.Height = 15
             Button20.Text = "+"
+        End If
+    End Sub
+
+    Private Sub Button25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button25.Click
+        If GroupBox10.Height = 15 Then
+            GroupBox10.AutoSize = True
+            Button25.Text = "-"
+        Else
+            GroupBox10.AutoSize = False
+            GroupBox10.Height = 15
+            Button25.Text = "+"
+        End If
+    End Sub
+
+    Private Sub Button28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button28.Click
+        If GroupBox11.Height = 15 Then
+            GroupBox11.AutoSize = True
+            Button28.Text = "-"
+        Else
+            GroupBox11.AutoSize = False
+            GroupBox11.Height = 15
+            Button28.Text = "+"
         End If
     End Sub
 

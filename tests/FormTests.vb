@@ -12,6 +12,12 @@ Public Class FormTests
         Click(form.Button12)
         Assert.Equal(height, form.GroupBox1.Height)
         Assert.Equal("-", form.Button12.Text)
+        Click(form.Button25)
+        Assert.Equal(15, form.GroupBox10.Height)
+        Assert.Equal("+", form.Button25.Text)
+        Click(form.Button25)
+        Assert.True(form.GroupBox10.Height > 15)
+        Assert.Equal("-", form.Button25.Text)
 
         Click(form.Button22)
         For Each box In {form.GroupBox1, form.GroupBox2, form.GroupBox3, form.GroupBox4, form.GroupBox5, form.GroupBox9, form.GroupBox10}

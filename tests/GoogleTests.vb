@@ -38,8 +38,10 @@ Public Class GoogleTests
         Next
         Dim form = Start()
         SignIn(form, "ann@example.com")
-        form.GetGroups()
+        SetField(form, "GoG", "Work")
+        Click(form.Button11)
         Assert.Equal({"", "Family", "Work"}, form.ComboBox4.Items.Cast(Of String)())
+        Assert.Equal("Work", form.ComboBox4.SelectedItem)
     End Sub
 
 End Class
