@@ -72,6 +72,11 @@ Partial Public Class Form1
         Dim c As Char
         Dim l As Integer = 5
         Dim k As Integer = 0
+        ' The saved value is protected with the user's key; one saved before that is read as it is.
+        Try
+            pl = System.Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(pl), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
+        Catch ex As SystemException
+        End Try
         Dim Length As Integer = pl.Length
         strTemp = pl
 
@@ -89,6 +94,7 @@ Partial Public Class Form1
                 LoadGmailInfo()
                 Label4.Text = "Cant Save Password.Enter Password and then sync"
                 Label4.Update()
+                Return ""
             End Try
         End While
         st = st.Substring(0, st.Length - 22)
@@ -110,7 +116,8 @@ Partial Public Class Form1
             st = String.Concat(st, "", ChrW(AscW(c) + l + k))
             k = k + 1
         End While
-        Return st
+        ' Only this Windows user's key can read the value back.
+        Return Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(st), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
     End Function
     Sub SaveGmailInfo()
         Dim xmldoc As New System.Xml.XmlDocument

@@ -10,7 +10,9 @@ Public Class SettingsTests
         Dim password = form.Encrypt("secret")
         form.Dispose()
         Reset()
-        Dim gmail As New XElement("Gmailinfo", New XElement("UserName", "ann@example.com"), New XElement("Password", password), New XElement("UserName1", "bob@example.com"), New XElement("Password1", password))
+        ' Profile 2's password as the program saved it before it protected passwords.
+        Dim oldPassword = New String("secret is the encrypted text".Select(Function(c, k) ChrW(AscW(c) + 5 + k)).ToArray())
+        Dim gmail As New XElement("Gmailinfo", New XElement("UserName", "ann@example.com"), New XElement("Password", password), New XElement("UserName1", "bob@example.com"), New XElement("Password1", oldPassword))
         gmail.Save(SettingsFile("GmailInfo.xml"))
         XDocument.Parse("<Schedinfo><EnableSchedule>True</EnableSchedule><Interval>2</Interval><SyncType>GmailToContacts</SyncType><OutlookFolder>Contacts in Personal Folders</OutlookFolder><OutlookFolderid>A,B</OutlookFolderid>" &
             "<EnableBaloonTip>False</EnableBaloonTip><OutlookCateg>False</OutlookCateg><GoogleGrps>False</GoogleGrps><Filas>False</Filas><Gog></Gog><Ouc></Ouc><OutlookFolder2></OutlookFolder2><OutlookFolderid2></OutlookFolderid2>" &
@@ -22,6 +24,7 @@ Public Class SettingsTests
         Assert.Equal(5, form.TabControl1.TabPages.Count)
         Assert.Equal("ann@example.com", form.TextBox1.Text)
         Assert.Equal("secret", form.TextBox2.Text)
+        Assert.Equal("secret", form.TextBox7.Text)
         Assert.True(form.RadioButton2.Checked)
         Assert.Equal("2", form.TextBox3.Text)
         Assert.Equal("2:00", form.Label11.Text)
@@ -42,6 +45,9 @@ Public Class SettingsTests
         form.CheckBox1.Checked = True
         form.TextBox3.Text = "3"
         Assert.Contains("Settings Saved", Click(form.Button8)(0))
+        ' The saved password is protected with the user's key.
+        Dim stored = XDocument.Load(SettingsFile("GmailInfo.xml")).Root.Element("Password").Value
+        Assert.NotEmpty(Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(stored), Nothing, Security.Cryptography.DataProtectionScope.CurrentUser))
 
         form = Start()
         Assert.Equal("ann@example.com", form.TextBox1.Text)
