@@ -904,6 +904,11 @@ Partial Public Class Form1
                     End If
                 End If
 
+                ' An empty Home 1 takes Home 2's number, as Gmail has no empty first home number.
+                If Home1Telephone = "" Then
+                    Home1Telephone = Home2Telephone
+                    Home2Telephone = ""
+                End If
                 'Home 1
                 If Home1Telephone <> "" And Home1Telephone IsNot Nothing Then
                     ' Home 1 is the first phone with the home rel.
@@ -1003,6 +1008,11 @@ Partial Public Class Form1
                     End If
                 End If
 
+                ' An empty Work 1 takes Work 2's number, as Gmail has no empty first work number.
+                If Business1Telephone = "" Then
+                    Business1Telephone = Business2Telephone
+                    Business2Telephone = ""
+                End If
                 'Work 1
                 If Business1Telephone <> "" And Business1Telephone IsNot Nothing Then
                     ' Work 1 is the first phone with the work rel. It follows the same rules as

@@ -787,6 +787,11 @@ Partial Public Class Form1
                     End If
                 End If
                 ' END MOBILE NUMBER
+                ' An empty Home 1 takes Home 2's number, as Gmail has no empty first home number.
+                If Home1Telephone = "" Then
+                    Home1Telephone = Home2Telephone
+                    Home2Telephone = ""
+                End If
                 ' 1 HOME PHONE
                 Dim idp1 As Integer
                 ' Home1 is the first home-rel number, and an empty Home1Telephone removes it.
@@ -887,6 +892,11 @@ Partial Public Class Form1
                 End If
                 'END HOME 2
 
+                ' An empty Work 1 takes Work 2's number, as Gmail has no empty first work number.
+                If Business1Telephone = "" Then
+                    Business1Telephone = Business2Telephone
+                    Business2Telephone = ""
+                End If
                 ' 1 Business PHONE
                 Dim idp3 As Integer
                 ' Business1 is the first work-rel number. Work fax entries use a separate rel and

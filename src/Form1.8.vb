@@ -268,7 +268,7 @@ Partial Public Class Form1
                 If FullName IsNot Nothing And FullName <> "" Then
 
                     Dim FN = FullName.TrimEnd().TrimStart().Replace(vbCr, "")
-                    Dim CFN = Cont.Name.FullName.TrimEnd().TrimStart().Replace(vbCr, "")
+                    Dim CFN = If(Cont.Name.FullName, "").TrimEnd().TrimStart().Replace(vbCr, "")
                     If FN <> CFN Then
                         Cont.Name.FullName = FullName
                         UPD = 1
@@ -1096,6 +1096,11 @@ Partial Public Class Form1
                     End If
 
 
+                ' An empty Home 1 takes Home 2's number, as Gmail has no empty first home number.
+                If Home1Telephone = "" Then
+                    Home1Telephone = Home2Telephone
+                    Home2Telephone = ""
+                End If
                 If Home1Telephone <> "" And Home1Telephone IsNot Nothing Then
                     Dim tlh1 As Boolean = False
                     Dim Itlh1 As Integer
@@ -1144,9 +1149,7 @@ Partial Public Class Form1
                     End If
 
                 ' Home2Telephone maps to the second phone entry with the #home rel, counted in
-                ' list order. Home1 is handled first, so if Home1 is empty and its entry was just
-                ' removed, the old second home number moves up to first place. Home2 then finds no
-                ' second entry and appends its value as a new one.
+                ' list order after Home1 is handled.
                 If Home2Telephone <> "" And Home2Telephone IsNot Nothing Then
                     Dim tlh1 As Boolean = False
                     Dim Itlh1 As Integer
@@ -1206,6 +1209,11 @@ Partial Public Class Form1
                     End If
                     End If
 
+                ' An empty Work 1 takes Work 2's number, as Gmail has no empty first work number.
+                If Business1Telephone = "" Then
+                    Business1Telephone = Business2Telephone
+                    Business2Telephone = ""
+                End If
                 ' Business1 and Business2 work the same way as Home1 and Home2. They use the first
                 ' and second numbers with the #work rel, in that order.
                 If Business1Telephone <> "" And Business1Telephone IsNot Nothing Then

@@ -5,6 +5,7 @@ Imports Google.GData.Extensions
 Public Class SyncTests
 
     Const Mobile As String = "http://schemas.google.com/g/2005#mobile"
+    Const Home As String = "http://schemas.google.com/g/2005#home"
 
     Shared Sub WriteOutlook(ByVal ParamArray contacts As XElement())
         Dim store = <Outlook>
@@ -66,6 +67,34 @@ Public Class SyncTests
 
         Synchronize(form, True)
         Assert.Equal(4, gmail.GetContacts().Entries.Count)
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyHomeOneLeavesOneCopyOfHomeTwo()
+        Reset()
+        WriteOutlook(<Contact EntryID="E1" FirstName="Ann" LastName="Lee" FullName="Ann Lee" Home2TelephoneNumber="555-2002"/>,
+                     <Contact EntryID="E2" Email1Address="solo@example.com" Home2TelephoneNumber="555-3002"/>)
+        Dim gmail = GoogleTests.Account("ann@example.com")
+        ' A Gmail contact with a name but no full name, and a nameless one, each with two home numbers.
+        Dim ann = GmailContact("Ann", "Lee", "555-2001")
+        ann.Name.FullName = Nothing
+        Dim solo = New Contact
+        solo.Emails.Add(New EMail("solo@example.com"))
+        solo.Phonenumbers.Add(New PhoneNumber With {.Value = "555-3001", .Rel = Home})
+        For Each c In {ann, solo}
+            c.Phonenumbers(0).Rel = Home
+            c.Phonenumbers.Add(New PhoneNumber With {.Value = If(c Is ann, "555-2002", "555-3002"), .Rel = Home})
+            gmail.Insert(Nothing, c)
+        Next
+        Dim form = Start()
+
+        For run = 1 To 2
+            Assert.Contains("2 contacts synchronized", Synchronize(form, True))
+            Dim all = gmail.GetContacts().Entries
+            Assert.Equal("Ann Lee", all(0).Name.FullName)
+            Assert.Equal({"555-2002"}, all(0).Phonenumbers.Select(Function(p) p.Value))
+            Assert.Equal({"555-3002"}, all(1).Phonenumbers.Select(Function(p) p.Value))
+        Next
     End Sub
 
     <Fact>
