@@ -33,8 +33,8 @@ Partial Public Class Form1
     ''' <summary>
     ''' Matches an incoming entry against the target folder by its first address, checking the
     ''' Email1, Email2 and Email3 slots in that order, then overwrites the match or creates a new
-    ''' contact. Errors during lookup, update or creation are swallowed, so a failed entry is simply
-    ''' not counted in CNT_OK.
+    ''' contact. Errors during lookup, update or creation are logged, and a failed entry is not
+    ''' counted in CNT_OK.
     ''' </summary>
     Public Sub SyncOutlookBlank(ByVal Email1 As String, ByVal Email2 As String, ByVal Email3 As String, ByVal HomeAddress As String, ByVal HomeAddressStreet As String, ByVal HomeAddressCity As String, ByVal HomeAddressPostalCode As String, ByVal HomeAddressPostOfficeBox As String, ByVal HomeAddressState As String, ByVal HomeAddressCountry As String, ByVal BusinessAddress As String, ByVal BusinessAddressStreet As String, ByVal BusinessAddressCity As String, ByVal BusinessAddressPostalCode As String, ByVal BusinessAddressPostOfficeBox As String, ByVal BusinessAddressState As String, ByVal BusinessAddressCountry As String, ByVal MobileNumber As String, ByVal Home1Telephone As String, ByVal Home2Telephone As String, ByVal Business1Telephone As String, ByVal Business2Telephone As String, ByVal HomeFax As String, ByVal BusinessFax As String, ByVal webpage As String, ByVal jobti As String, ByVal comp As String, ByVal notes As String, ByVal Grpc As String, ByVal Pht As String)
 
@@ -79,14 +79,14 @@ Partial Public Class Form1
 
         Try
             myContact = Nothing
-            myContact = TryCast(foundDest.Items.Find("[Email1Address] = '" & Email1 & "'"), Outlook.ContactItem)
+            If Email1 <> "" Then myContact = TryCast(foundDest.Items.Find("[Email1Address] = '" & Replace(Email1, "'", "''") & "'"), Outlook.ContactItem)
             If myContact IsNot Nothing Then
                 found = True
             Else
                 myContact = Nothing
                 ' The Email2 and Email3 lookups run only for a non-empty address.
                 If Email1 <> "" Then
-                    myContact = TryCast(foundDest.Items.Find("[Email2Address] = '" & Email1 & "'"), Outlook.ContactItem)
+                    myContact = TryCast(foundDest.Items.Find("[Email2Address] = '" & Replace(Email1, "'", "''") & "'"), Outlook.ContactItem)
                     If myContact IsNot Nothing Then
                         ' The incoming address is kept in the slot where it matched, and Email1 is
                         ' cleared. For example, if "a@x" is found in Email2Address, the match ends
@@ -97,7 +97,7 @@ Partial Public Class Form1
                     Else
                         myContact = Nothing
                         If Email1 <> "" Then
-                            myContact = TryCast(foundDest.Items.Find("[Email3Address] = '" & Email1 & "'"), Outlook.ContactItem)
+                            myContact = TryCast(foundDest.Items.Find("[Email3Address] = '" & Replace(Email1, "'", "''") & "'"), Outlook.ContactItem)
                             If myContact IsNot Nothing Then
                                 Email3 = Email1
                                 Email1 = ""
@@ -163,6 +163,7 @@ Partial Public Class Form1
                 CNT_OK = CNT_OK + 1
             End If
         Catch ex As SystemException
+            WriteErrorLog("Error at Updating Outlook Contact " & ex.Message)
         End Try
 
         ' This step also runs when the lookup above threw before found was set, so a failed lookup
@@ -215,6 +216,7 @@ Partial Public Class Form1
                 CNT_OK = CNT_OK + 1
             End If
         Catch ex As SystemException
+            WriteErrorLog("Error at Inserting New Outlook Contact " & ex.Message)
         End Try
     End Sub
     ''' <summary>
@@ -259,7 +261,7 @@ Partial Public Class Form1
         Try
             myContact = Nothing
             ' The company value is wrapped in double quotes inside the Find filter.
-            myContact = TryCast(foundDest.Items.Find("[CompanyName] = """ & comp & """"), Outlook.ContactItem)
+            myContact = TryCast(foundDest.Items.Find("[CompanyName] = """ & Replace(comp, """", """""") & """"), Outlook.ContactItem)
             If myContact IsNot Nothing Then
                 found = True
             End If
@@ -314,6 +316,7 @@ Partial Public Class Form1
                 CNT_OK = CNT_OK + 1
             End If
         Catch ex As SystemException
+            WriteErrorLog("Error at Updating Outlook Contact " & ex.Message)
         End Try
 
         Try
@@ -359,6 +362,7 @@ Partial Public Class Form1
                 CNT_OK = CNT_OK + 1
             End If
         Catch ex As SystemException
+            WriteErrorLog("Error at Inserting New Outlook Contact " & ex.Message)
         End Try
     End Sub
     ''' <summary>

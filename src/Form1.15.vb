@@ -783,7 +783,7 @@ Partial Public Class Form1
             Timer1.Enabled = True
         Else
             TextBox3.Enabled = False
-            Timer1.Enabled = True
+            Timer1.Enabled = False
 
         End If
     End Sub

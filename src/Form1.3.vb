@@ -58,7 +58,7 @@ Partial Public Class Form1
                 ' If ComboBox3 has no selection, SelectedItem.ToString throws
                 ' NullReferenceException. The catch below then reads every item in the folder, so
                 ' no category filter is applied.
-                Olcx = Oufold.Items.Restrict("[Categories] = '" & ComboBox3.SelectedItem.ToString & "'") 'restrict only to categories specified
+                Olcx = Oufold.Items.Restrict("[Categories] = '" & Replace(ComboBox3.SelectedItem.ToString, "'", "''") & "'") 'restrict only to categories specified
             Catch nullex2a As NullReferenceException
                 Olcx = Oufold.Items 'get all the contacts nomatter what
             End Try
@@ -151,7 +151,7 @@ Partial Public Class Form1
                 Oufold = myns.GetFolderFromID(cosa(0), cosa(1))
                 Dim Olcx As Outlook.Items
                 Try
-                    Olcx = Oufold.Items.Restrict("[Categories] = '" & ComboBox3.SelectedItem.ToString & "'") 'restrict only to categories specified
+                    Olcx = Oufold.Items.Restrict("[Categories] = '" & Replace(ComboBox3.SelectedItem.ToString, "'", "''") & "'") 'restrict only to categories specified
                 Catch nullex2a As NullReferenceException
                     Olcx = Oufold.Items 'get all the contacts nomatter what
                 End Try
@@ -329,6 +329,7 @@ Partial Public Class Form1
                 CNT_OK = CNT_OK + 1
             End If
         Catch ex As Exception ' Item was not in Categorie
+            WriteErrorLog("Error at Updating Outlook Contact " & ex.Message)
         End Try
 
         'Add the contact to a different Category by adding an entry to another Folder.

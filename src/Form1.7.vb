@@ -58,17 +58,16 @@ Partial Public Class Form1
         Try
             contact = Nothing
             ' Single quotes are doubled so the address can sit inside the quoted Find filter.
-            contact = TryCast(fso.Items.Find("[Email1Address] = '" & Replace(Email1, "'", "''") & "'"), Outlook.ContactItem)
-            ' Each address is matched only against its own slot. Email2 is searched only when
-            ' Email1 finds nothing, and Email3 only when Email2 is non-empty and also finds
-            ' nothing.
+            If Email1 <> "" Then contact = TryCast(fso.Items.Find("[Email1Address] = '" & Replace(Email1, "'", "''") & "'"), Outlook.ContactItem)
+            ' Each non-empty address is matched only against its own slot. Email2 is searched only
+            ' when Email1 finds nothing, and Email3 only when Email2 also finds nothing.
             If (contact IsNot Nothing) Then
                 dw = True
             Else
                 contact = Nothing
 
-                If (Email2 <> "") Then
-                    contact = TryCast(fso.Items.Find("[Email2Address] = '" & Replace(Email2, "'", "''") & "'"), Outlook.ContactItem)
+                If (Email2 <> "" Or Email3 <> "") Then
+                    If Email2 <> "" Then contact = TryCast(fso.Items.Find("[Email2Address] = '" & Replace(Email2, "'", "''") & "'"), Outlook.ContactItem)
 
                     If (contact IsNot Nothing) Then
                         dw = True
@@ -166,7 +165,7 @@ Partial Public Class Form1
             End If
 
         Catch In2 As SystemException
-            'ok
+            WriteErrorLog("Error at Inserting New Outlook Contact " & In2.Message)
 
 
         End Try

@@ -9,7 +9,7 @@ Public Class SyncTests
 
     Shared Sub WriteOutlook(ByVal ParamArray contacts As XElement())
         Dim store = <Outlook>
-                        <Category>Friends</Category>
+                        <Category>Lee's Friends</Category>
                         <Folder Name="Personal Folders" Type="0" EntryID="P0" StoreID="S1">
                             <Folder Name="Contacts" Type="2" EntryID="P1" Default="true"><%= contacts %></Folder>
                         </Folder>
@@ -120,7 +120,7 @@ Public Class SyncTests
     <Fact>
     Public Sub OptionsGroupCategoryAndFileAs()
         Reset()
-        WriteOutlook(<Contact EntryID="E1" FirstName="Ann" LastName="Lee" FullName="Ann Lee" FileAs="Lee, Ann" Categories="Friends"/>,
+        WriteOutlook(<Contact EntryID="E1" FirstName="Ann" LastName="Lee" FullName="Ann Lee" FileAs="Lee, Ann" Categories="Lee's Friends"/>,
                      <Contact EntryID="E2" FirstName="Bob" LastName="Stone" FullName="Bob Stone" FileAs="Stone, Bob" Categories="Work"/>)
         Dim gmail = GoogleTests.Account("ann@example.com")
         gmail.Insert(Nothing, New Group With {.Title = "Family"})
@@ -132,7 +132,7 @@ Public Class SyncTests
         form.CheckBox2.Checked = True
         form.ComboBox4.SelectedIndex = form.ComboBox4.Items.IndexOf("Family")
         form.CheckBox5.Checked = True
-        form.ComboBox3.SelectedIndex = form.ComboBox3.Items.IndexOf("Friends")
+        form.ComboBox3.SelectedIndex = form.ComboBox3.Items.IndexOf("Lee's Friends")
         form.CheckBox4.Checked = True
 
         Synchronize(form, True)
@@ -167,6 +167,10 @@ Public Class SyncTests
         Assert.Equal("Ann Lee", GoogleTests.Account("ann@example.com").GetContacts().Entries.Single().Name.FullName)
         Assert.Contains("1 contacts synchronized", form.Label4.Text)
         Assert.Equal("1:00", form.Label11.Text)
+
+        ' Turning the schedule off stops the countdown.
+        form.CheckBox1.Checked = False
+        Assert.False(form.Timer1.Enabled)
     End Sub
 
 End Class

@@ -206,7 +206,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
         ' A filter reads [Property] = 'value' or [Property] = "value", the quote doubled inside.
         Private Shared Function Matches(ByVal filter As String) As Func(Of ContactItem, Boolean)
-            Dim m = Regex.Match(filter, "^\s*\[(\w+)\]\s*=\s*(['""])(.*)\2\s*$")
+            Dim m = Regex.Match(filter, "^\s*\[(\w+)\]\s*=\s*(['""])((?:(?!\2).|\2\2)*)\2\s*$")
             If Not m.Success Then Throw New COMException("Cannot parse condition. Error at """ & filter & """.")
             Dim prop = GetType(ContactItem).GetProperty(m.Groups(1).Value)
             Dim value = m.Groups(3).Value.Replace(m.Groups(2).Value & m.Groups(2).Value, m.Groups(2).Value)
