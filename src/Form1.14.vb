@@ -61,6 +61,14 @@ Partial Public Class Form1
             Dim entry As Contact
             For Each entry In f.Entries
                 Try
+                    ' A row left half written by a contact that failed is emptied before reuse.
+                    For k As Integer = 0 To 42
+                        ouconta(i, k) = ""
+                    Next
+                    nme2(i) = ""
+                    nme3(i) = ""
+                    nme4(i) = ""
+                    nme5(i) = ""
 
                     ' Rows start at 1, so row 0 of every table is never written by a fetch.
                     ouconta(i, 0) = entry.Name.FullName
@@ -298,13 +306,13 @@ Partial Public Class Form1
 
 
         Catch exx1 As IndexOutOfRangeException
-
+            gcf = True
 
         Catch exs2 As SystemException
-
+            gcf = True
 
         Catch er As GDataRequestException
-
+            gcf = True
 
         End Try
     End Sub
@@ -338,6 +346,14 @@ Partial Public Class Form1
 
             For Each entry In f.Entries
                 Try
+                    ' A row left half written by a contact that failed is emptied before reuse.
+                    For k As Integer = 0 To 42
+                        ouconta1(i, k) = ""
+                    Next
+                    nme2(i) = ""
+                    nme3(i) = ""
+                    nme4(i) = ""
+                    nme5(i) = ""
 
                     ouconta1(i, 0) = entry.Name.FullName
 
@@ -607,9 +623,9 @@ Partial Public Class Form1
     End Sub
     Public Sub ClearArray()
 
-        ' Assumes at least 10000 rows and 38 columns. Only columns 0-37 are reset.
+        ' Assumes at least 10000 rows and 43 columns, and resets them all.
         For i As Integer = 0 To 9999
-            For k As Integer = 0 To 37
+            For k As Integer = 0 To 42
                 ouconta(i, k) = ""
             Next
 
@@ -622,7 +638,7 @@ Partial Public Class Form1
 
         For i As Integer = 0 To 9999
 
-            For k As Integer = 0 To 37
+            For k As Integer = 0 To 42
                 ouconta1(i, k) = ""
             Next
             nme(i) = ""

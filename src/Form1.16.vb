@@ -279,11 +279,14 @@ Partial Public Class Form1
     Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer2.Tick
         isda = isda + 1
         Dim res As New ResourceManager("WindowsApplication1.res", GetType(Form1).Assembly)
+        Dim shown As Icon = NotifyIcon1.Icon
         If (isda Mod 2) = 0 Then
             NotifyIcon1.Icon = DirectCast(res.GetObject("Copy_of_Synchronizef_hcopy"), Icon)
         Else
             NotifyIcon1.Icon = DirectCast(res.GetObject("Synchronizef_hcopy2"), Icon)
         End If
+        ' Each tick loads a new icon, so the one it replaces is released.
+        shown.Dispose()
     End Sub
 
     Private Sub TabPage1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabPage1.Click

@@ -220,6 +220,8 @@ Partial Public Class Form1
             ' from one folder to the next. For example, 3 contacts in the first folder and 2 in
             ' the second fill rows 1-5.
             i3 = 0
+            ClearArray()
+            cnt = 0
             ' Item 0 of ComboBox2 is skipped. Only items 1 onward are read as folder ID pairs.
             For p = 1 To ComboBox2.Items.Count - 1
                 ' Each item must be "entryID,storeID", the same as in the single-folder path.

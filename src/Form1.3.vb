@@ -144,6 +144,8 @@ Partial Public Class Form1
             ' cnt_fix is not reset per folder, so rows from all folders go into one table. For
             ' example, 3 contacts in the first folder and 2 in the next fill rows 1 to 5.
             cnt_fix = 0
+            ClearArray()
+            cnt = 0
             ' Starts at index 1, so entry 0 of ComboBox2 is not read. Every later folder is read
             ' with the same category filter.
             For c = 1 To ComboBox2.Items.Count - 1

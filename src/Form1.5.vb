@@ -698,7 +698,7 @@ Partial Public Class Form1
                 cnt_run = cnt_run + 1
                 CNT_OK += 1
 
-            Catch err As System.SystemException
+            Catch err As System.Exception
                 WriteErrorLog(err.Message & " at the Contact " & ec.Name.FullName)
 
             End Try

@@ -44,19 +44,22 @@ Partial Public Class Form1
         ' Both lists start with this entry so their indexes stay aligned.
         cdv.Items.Add("All Contacts")
         cdv1.Items.Add("All Contacts")
+        ' Without a namespace only "All Contacts" is listed; folders are then browsed for.
+        If oNS Is Nothing Then Return 1
         For Each fd As Outlook.MAPIFolder In oNS.Folders
             Try
                 If fd.DefaultItemType = Outlook.OlItemType.olContactItem Then
+                    ' The IDs are read first, so a folder whose IDs fail is added to neither list.
+                    cdv1.Items.Add(fd.EntryID & "," & fd.StoreID)
                     cdv.Items.Add(fd.Name)
                     fw = cdv.CreateGraphics()
                     size = fw.MeasureString(fd.Name, cdv.Font)
+                    fw.Dispose()
                     newWid = size.Width
                     ' The dropdown only ever widens, so it never drops below its designer width.
                     If cdv.Width < newWid Then
                         cdv.Width = newWid
                     End If
-
-                    cdv1.Items.Add(fd.EntryID & "," & fd.StoreID)
                 End If
             Catch ex As System.Runtime.InteropServices.COMException
                 MessageBox.Show("Unable to Load Default Outlook Folders. Use Browse Folder.")
@@ -72,25 +75,25 @@ Partial Public Class Form1
 
                     If f.DefaultItemType = Outlook.OlItemType.olContactItem Then
 
+                        cdv1.Items.Add(f.EntryID & "," & f.StoreID)
                         cdv.Items.Add(f.Name & " in " & fd.Name)
 
                         fw = cdv.CreateGraphics()
                         size = fw.MeasureString(f.Name & " in " & fd.Name, cdv.Font)
+                        fw.Dispose()
                         ' Subfolder entries get 10 pixels of padding, e.g. a measured 143.6
                         ' becomes 153.6, stored as 154.
                         newWid = size.Width + 10
                         If cdv.Width < newWid Then
                             cdv.Width = newWid
                         End If
-
-                        cdv1.Items.Add(f.EntryID & "," & f.StoreID)
                     End If
                 Catch ex As System.Runtime.InteropServices.COMException
                     MessageBox.Show("Use Browse Folder.Cant Fetch Default Folders")
-                    WriteErrorLog("Error Fetching Folder : " & fd.Name & " " & ex.Message)
+                    WriteErrorLog("Error Fetching Folder : " & f.Name & " " & ex.Message)
                 Catch exx As System.SystemException
                     MessageBox.Show("Use Browse Folder.Cant Fetch Default Folders")
-                    WriteErrorLog("Error Fetching Folder : " & fd.Name & " " & exx.Message)
+                    WriteErrorLog("Error Fetching Folder : " & f.Name & " " & exx.Message)
                 End Try
             Next
         Next
