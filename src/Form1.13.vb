@@ -41,10 +41,7 @@ Partial Public Class Form1
             ' take a row.
             For Each contactItem As Contact In f.Entries
                 Try
-                    ' A row left half written by a contact that failed is emptied before reuse.
-                    For k As Integer = 0 To 42
-                        ouconta(i, k) = ""
-                    Next
+                    ClearRow(ouconta, i)
                     ouconta(i, 0) = contactItem.Name.FullName
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
                     Refresh2()
@@ -226,14 +223,7 @@ Partial Public Class Form1
             ' contact.
             For Each contactItem As Contact In f.Entries
                 Try
-                    ' A row left half written by a contact that failed is emptied before reuse.
-                    For k As Integer = 0 To 42
-                        ouconta1(i, k) = ""
-                    Next
-                    nme2(i) = ""
-                    nme3(i) = ""
-                    nme4(i) = ""
-                    nme5(i) = ""
+                    ClearRow(ouconta1, i)
                     ouconta1(i, 0) = contactItem.Name.FullName
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
                     Refresh2()

@@ -61,14 +61,7 @@ Partial Public Class Form1
             Dim entry As Contact
             For Each entry In f.Entries
                 Try
-                    ' A row left half written by a contact that failed is emptied before reuse.
-                    For k As Integer = 0 To 42
-                        ouconta(i, k) = ""
-                    Next
-                    nme2(i) = ""
-                    nme3(i) = ""
-                    nme4(i) = ""
-                    nme5(i) = ""
+                    ClearRow(ouconta, i)
 
                     ' Rows start at 1, so row 0 of every table is never written by a fetch.
                     ouconta(i, 0) = entry.Name.FullName
@@ -346,14 +339,7 @@ Partial Public Class Form1
 
             For Each entry In f.Entries
                 Try
-                    ' A row left half written by a contact that failed is emptied before reuse.
-                    For k As Integer = 0 To 42
-                        ouconta1(i, k) = ""
-                    Next
-                    nme2(i) = ""
-                    nme3(i) = ""
-                    nme4(i) = ""
-                    nme5(i) = ""
+                    ClearRow(ouconta1, i)
 
                     ouconta1(i, 0) = entry.Name.FullName
 
@@ -665,6 +651,20 @@ Partial Public Class Form1
         Next
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Empties row i of a contact table and of the e-mail and company lookups, so that a row which
+    ''' a contact failing partway left half written is reused empty.
+    ''' </summary>
+    Sub ClearRow(ByVal table(,) As String, ByVal i As Integer)
+        For k As Integer = 0 To 42
+            table(i, k) = ""
+        Next
+        nme2(i) = ""
+        nme3(i) = ""
+        nme4(i) = ""
+        nme5(i) = ""
     End Sub
 
 
