@@ -1,8 +1,6 @@
 Imports System.Net.Mail
 Imports Microsoft.Office.Interop
 Imports Outlook = Microsoft.Office.Interop.Outlook
-Imports WindowsApplication1.SuggestionProviders
-Imports WindowsApplication1.ContactsExtensions
 Imports System.IO
 Imports System.Runtime.InteropServices
 Partial Public Class Form1

@@ -17,9 +17,6 @@ Imports Google.GData.Client
 Imports Google.GData.Contacts
 Imports Google.GData.Extensions
 Imports WindowsApplication1.Form1
-Imports WindowsApplication1.CGmailContacts
-Imports WindowsApplication1.CWebDialogCallback
-Imports WindowsApplication1.CSettings
 Imports Microsoft.Win32
 
 
