@@ -25,7 +25,6 @@ Partial Public Class Form1
         'when only 1 category or multiple categories present
         Dim x As Integer
         x = 1
-        Dim oConn As System.Data.OleDb.OleDbCommand 'necessary for connecting to the file
         Dim cnt_fix As Integer
         Dim Olc As Outlook.ContactItem 'declaring variable for the contact details
         Dim cosa As String() = New String(2) {} 'get the array for all the conactitems

@@ -23,7 +23,6 @@ Partial Public Class Form1
     Function GetAllOutlookContacts()
         Dim i3, ContKtr As Integer
         ContKtr = 1
-        Dim objCmd As OleDbCommand 'command object
         Dim ary(2) As String
         Dim lastfieldname As String
         Dim ContactItem As Outlook.ContactItem
