@@ -55,7 +55,7 @@ Public Class Contact_Sync_Login
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Process.Start(Form1.url111)
+        Process.Start(Form1.authorizationUrl)
     End Sub
 
 

@@ -8,23 +8,23 @@ Imports Google.GData.Contacts
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim O2PAram As New OAuth2Parameters
+    Dim oauthParameters As New OAuth2Parameters
     Dim Rs As RequestSettings
-    Dim ouconta1(9999, 42) As String
-    Dim ary As Integer
-    Dim nme(9999) As String
-    Dim gcf As Boolean
-    Dim nme5(9999) As String
-    Dim grptid(9999) As String
+    Dim gmailIndexRows(9999, 42) As String
+    Dim gmailTotalResults As Integer
+    Dim gmailFullNames(9999) As String
+    Dim gmailFetchFailed As Boolean
+    Dim gmailCompanies(9999) As String
+    Dim groupIds(9999) As String
     Dim delcnt As Integer
 
     ''' <summary>
-    ''' Reads every contact into ouconta, one row per contact from row 1, and sets gcf when login,
-    ''' captcha, network or null-reference errors stop the fetch.
+    ''' Reads every contact into contactRows, one row per contact from row 1, and sets
+    ''' gmailFetchFailed when login, captcha, network or null-reference errors stop the fetch.
     ''' </summary>
     Public Sub GetAllGmailContacts()
         Try
-            Rs = New RequestSettings("Gmail Sync", O2PAram)
+            Rs = New RequestSettings("Gmail Sync", oauthParameters)
             cr = New ContactsRequest(Rs)
             SetProxy()
             ' With AutoPaging the library fetches further pages of 100 while f.Entries is
@@ -41,31 +41,31 @@ Partial Public Class Form1
             ' take a row.
             For Each contactItem As Contact In f.Entries
                 Try
-                    ClearRow(ouconta, i)
-                    ouconta(i, 0) = contactItem.Name.FullName
+                    ClearRow(contactRows, i)
+                    contactRows(i, 0) = contactItem.Name.FullName
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
                     Refresh2()
                     If contactItem.Emails.Count > 0 Then
-                        ouconta(i, 1) = contactItem.Emails(0).Address
+                        contactRows(i, 1) = contactItem.Emails(0).Address
                     End If
                     If contactItem.Emails.Count > 1 Then
-                        ouconta(i, 2) = contactItem.Emails(1).Address
+                        contactRows(i, 2) = contactItem.Emails(1).Address
                     End If
                     If contactItem.Emails.Count > 2 Then
-                        ouconta(i, 3) = contactItem.Emails(2).Address
+                        contactRows(i, 3) = contactItem.Emails(2).Address
                     End If
                     ' Only the first home address is kept, in columns 4 to 10; later home
                     ' addresses are ignored.
                     For Each PostalAddress As StructuredPostalAddress In contactItem.PostalAddresses
 
                         If PostalAddress.Rel = "http://schemas.google.com/g/2005#home" Then
-                            ouconta(i, 4) = PostalAddress.Housename
-                            ouconta(i, 5) = PostalAddress.Street
-                            ouconta(i, 6) = PostalAddress.City
-                            ouconta(i, 7) = PostalAddress.Postcode
-                            ouconta(i, 8) = PostalAddress.Pobox
-                            ouconta(i, 9) = PostalAddress.Region
-                            ouconta(i, 10) = PostalAddress.Country
+                            contactRows(i, 4) = PostalAddress.Housename
+                            contactRows(i, 5) = PostalAddress.Street
+                            contactRows(i, 6) = PostalAddress.City
+                            contactRows(i, 7) = PostalAddress.Postcode
+                            contactRows(i, 8) = PostalAddress.Pobox
+                            contactRows(i, 9) = PostalAddress.Region
+                            contactRows(i, 10) = PostalAddress.Country
                             Exit For
                         End If
 
@@ -74,13 +74,13 @@ Partial Public Class Form1
                     For Each PostalAddress As StructuredPostalAddress In contactItem.PostalAddresses
 
                         If PostalAddress.Rel = "http://schemas.google.com/g/2005#work" Then
-                            ouconta(i, 11) = PostalAddress.Housename
-                            ouconta(i, 12) = PostalAddress.Street
-                            ouconta(i, 13) = PostalAddress.City
-                            ouconta(i, 14) = PostalAddress.Postcode
-                            ouconta(i, 15) = PostalAddress.Pobox
-                            ouconta(i, 16) = PostalAddress.Region
-                            ouconta(i, 17) = PostalAddress.Country
+                            contactRows(i, 11) = PostalAddress.Housename
+                            contactRows(i, 12) = PostalAddress.Street
+                            contactRows(i, 13) = PostalAddress.City
+                            contactRows(i, 14) = PostalAddress.Postcode
+                            contactRows(i, 15) = PostalAddress.Pobox
+                            contactRows(i, 16) = PostalAddress.Region
+                            contactRows(i, 17) = PostalAddress.Country
                             Exit For
                         End If
                     Next
@@ -98,33 +98,33 @@ Partial Public Class Form1
                     For Each ph As PhoneNumber In contactItem.Phonenumbers
 
                         If pcmobile = False And ph.Rel = "http://schemas.google.com/g/2005#mobile" Then
-                            ouconta(i, 18) = ph.Value
+                            contactRows(i, 18) = ph.Value
                             pcmobile = True
                         End If
                         If pchome = False And ph.Rel = "http://schemas.google.com/g/2005#home" Then
-                            ouconta(i, 19) = ph.Value
+                            contactRows(i, 19) = ph.Value
                             pchome = True
                         Else
                             If pchome1 = False And ph.Rel = "http://schemas.google.com/g/2005#home" Then
-                                ouconta(i, 20) = ph.Value
+                                contactRows(i, 20) = ph.Value
                                 pchome1 = True
                             End If
                         End If
                         If pcwork = False And ph.Rel = "http://schemas.google.com/g/2005#work" Then
-                            ouconta(i, 21) = ph.Value
+                            contactRows(i, 21) = ph.Value
                             pcwork = True
                         Else
                             If pcwork1 = False And ph.Rel = "http://schemas.google.com/g/2005#work" Then
-                                ouconta(i, 22) = ph.Value
+                                contactRows(i, 22) = ph.Value
                                 pcwork1 = True
                             End If
                         End If
                         If pcfx = False And ph.Rel = "http://schemas.google.com/g/2005#work_fax" Then
-                            ouconta(i, 23) = ph.Value
+                            contactRows(i, 23) = ph.Value
                             pcfx = True
                         End If
                         If pchomefx = False And ph.Rel = "http://schemas.google.com/g/2005#home_fax" Then
-                            ouconta(i, 24) = ph.Value
+                            contactRows(i, 24) = ph.Value
                             pchomefx = True
                         End If
                     Next
@@ -133,32 +133,32 @@ Partial Public Class Form1
                         ' the last one is kept.
                         For j As Integer = 0 To contactItem.ContactEntry.Websites.Count - 1
                             If contactItem.ContactEntry.Websites(j).Rel = "home-page" Then
-                                ouconta(i, 25) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
+                                contactRows(i, 25) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
                             End If
                         Next
                     End If
 
-                    ouconta(i, 26) = contactItem.Name.NamePrefix
-                    ouconta(i, 27) = contactItem.Name.GivenName
-                    ouconta(i, 28) = contactItem.Name.AdditionalName
-                    ouconta(i, 29) = contactItem.Name.FamilyName
-                    ouconta(i, 30) = contactItem.Name.NameSuffix
+                    contactRows(i, 26) = contactItem.Name.NamePrefix
+                    contactRows(i, 27) = contactItem.Name.GivenName
+                    contactRows(i, 28) = contactItem.Name.AdditionalName
+                    contactRows(i, 29) = contactItem.Name.FamilyName
+                    contactRows(i, 30) = contactItem.Name.NameSuffix
 
                     ' Only the first organization is read: its title goes to 31 and its name to
                     ' 32.
                     If contactItem.ContactEntry.Organizations.Count > 0 Then
-                        ouconta(i, 31) = contactItem.Organizations(0).Title
-                        ouconta(i, 32) = contactItem.Organizations(0).Name
+                        contactRows(i, 31) = contactItem.Organizations(0).Title
+                        contactRows(i, 32) = contactItem.Organizations(0).Name
                     End If
-                    ouconta(i, 33) = CType(contactItem, Entry).Content
+                    contactRows(i, 33) = CType(contactItem, Entry).Content
 
                     ' Column 34 holds the group names joined by commas, in membership order. A
                     ' contact with no groups leaves it unset.
                     For j As Integer = 0 To contactItem.GroupMembership.Count - 1
                         If j <> 0 Then
-                            ouconta(i, 34) = ouconta(i, 34) & "," & FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            contactRows(i, 34) = contactRows(i, 34) & "," & FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
                         Else
-                            ouconta(i, 34) = FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            contactRows(i, 34) = FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
                         End If
                     Next
                     ' i advances only after the whole contact is read, so a contact that throws
@@ -174,24 +174,24 @@ Partial Public Class Form1
             Next
 
         Catch Nfx As NullReferenceException
-            gcf = True
+            gmailFetchFailed = True
         Catch CaR As CaptchaRequiredException
             MessageBox.Show("Check Gmail Username .. " & CaR.Message)
-            gcf = True
+            gmailFetchFailed = True
         Catch ex As Google.GData.Client.InvalidCredentialsException
             MessageBox.Show("Check Username and Password. Save Settings. Try again " & ex.Message)
-            gcf = True
+            gmailFetchFailed = True
         Catch Grex As GDataRequestException
             ' The login form is disposed before the network message is shown.
             My.Forms.Contact_Sync_Login.Dispose()
             MessageBox.Show("Check Firewall \\ Network Settings.Cannot Connect to Server.. " & Grex.Message)
-            gcf = True
+            gmailFetchFailed = True
         End Try
     End Sub
     ''' <summary>
-    ''' Like GetAllGmailContacts, but it fills ouconta1 and the parallel nme arrays and ecn2 for the
-    ''' group picked in ComboBox4. It also reads profile, birthday, anniversary, company, spouse and
-    ''' car fields.
+    ''' Like GetAllGmailContacts, but it fills gmailIndexRows and the parallel name arrays
+    ''' and gmailContacts for the group picked in ComboBox4. It also reads profile, birthday,
+    ''' anniversary, company, spouse and car fields.
     ''' </summary>
     Public Sub GetAllGmailContacts1Grp()
         Try
@@ -199,65 +199,66 @@ Partial Public Class Form1
             cr = Nothing
             f = Nothing
             ' Fresh request settings and a fresh request are built on each call.
-            Rs = New RequestSettings("Gmail Sync", O2PAram)
+            Rs = New RequestSettings("Gmail Sync", oauthParameters)
             cr = New ContactsRequest(Rs)
             SetProxy()
             Rs.PageSize = 100
             Rs.AutoPaging = True
             Dim query As New ContactsQuery(ContactsQuery.CreateContactsUri("default"))
             Try
-                ' The combo index is one ahead of grptid. If the shifted index falls outside
-                ' grptid, for example -1 when the first item is picked, the exception is ignored,
+                ' The combo index is one ahead of groupIds. If the shifted index falls outside
+                ' groupIds, for example -1 when the first item is picked, the exception is ignored,
                 ' no group filter is set and every contact is fetched.
-                query.Group = grptid(ComboBox4.SelectedIndex - 1)
+                query.Group = groupIds(ComboBox4.SelectedIndex - 1)
             Catch ex As IndexOutOfRangeException
             End Try
             f = cr.Get(Of Contact)(query)
-            ' ary holds the server's total count, which can be larger than cnt when contacts are
-            ' skipped.
-            ary = f.TotalResults
+            ' gmailTotalResults holds the server's total count, which can be larger than cnt when
+            ' contacts are skipped.
+            gmailTotalResults = f.TotalResults
             Dim i As Integer = 1
             cnt = 0
             delcnt = 0
-            ' Rows start at 1, and row i of ouconta1, nme to nme5 and ecn2 all describe the same
-            ' contact.
+            ' Rows start at 1, and row i of gmailIndexRows, gmailFullNames to gmailCompanies and
+            ' gmailContacts all describe the same contact.
             For Each contactItem As Contact In f.Entries
                 Try
-                    ClearRow(ouconta1, i)
-                    ouconta1(i, 0) = contactItem.Name.FullName
+                    ClearRow(gmailIndexRows, i)
+                    gmailIndexRows(i, 0) = contactItem.Name.FullName
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
                     Refresh2()
-                    ' nme, nme1, nme1a, nme1b, nme2 to nme4 and nme5 copy the full, given,
+                    ' gmailFullNames, gmailGivenNames, gmailAdditionalNames, gmailFamilyNames,
+                    ' gmailFirstEmails to gmailThirdEmails and gmailCompanies copy the full, given,
                     ' additional and family names, up to three e-mails and the first organization
                     ' name.
-                    nme(i) = contactItem.Name.FullName
-                    nme1(i) = contactItem.Name.GivenName
-                    nme1a(i) = contactItem.Name.AdditionalName
-                    nme1b(i) = contactItem.Name.FamilyName
-                    ecn2(i) = contactItem
+                    gmailFullNames(i) = contactItem.Name.FullName
+                    gmailGivenNames(i) = contactItem.Name.GivenName
+                    gmailAdditionalNames(i) = contactItem.Name.AdditionalName
+                    gmailFamilyNames(i) = contactItem.Name.FamilyName
+                    gmailContacts(i) = contactItem
                     If contactItem.Emails.Count > 0 Then
-                        ouconta1(i, 1) = contactItem.Emails(0).Address
-                        nme2(i) = contactItem.Emails(0).Address
+                        gmailIndexRows(i, 1) = contactItem.Emails(0).Address
+                        gmailFirstEmails(i) = contactItem.Emails(0).Address
 
                     End If
                     If contactItem.Emails.Count > 1 Then
-                        ouconta1(i, 2) = contactItem.Emails(1).Address
-                        nme3(i) = contactItem.Emails(1).Address
+                        gmailIndexRows(i, 2) = contactItem.Emails(1).Address
+                        gmailSecondEmails(i) = contactItem.Emails(1).Address
                     End If
                     If contactItem.Emails.Count > 2 Then
-                        ouconta1(i, 3) = contactItem.Emails(2).Address
-                        nme4(i) = contactItem.Emails(2).Address
+                        gmailIndexRows(i, 3) = contactItem.Emails(2).Address
+                        gmailThirdEmails(i) = contactItem.Emails(2).Address
                     End If
                     For Each PostalAddress As StructuredPostalAddress In contactItem.PostalAddresses
 
                         If PostalAddress.Rel = "http://schemas.google.com/g/2005#home" Then
-                            ouconta1(i, 4) = PostalAddress.Housename
-                            ouconta1(i, 5) = PostalAddress.Street
-                            ouconta1(i, 6) = PostalAddress.City
-                            ouconta1(i, 7) = PostalAddress.Postcode
-                            ouconta1(i, 8) = PostalAddress.Pobox
-                            ouconta1(i, 9) = PostalAddress.Region
-                            ouconta1(i, 10) = PostalAddress.Country
+                            gmailIndexRows(i, 4) = PostalAddress.Housename
+                            gmailIndexRows(i, 5) = PostalAddress.Street
+                            gmailIndexRows(i, 6) = PostalAddress.City
+                            gmailIndexRows(i, 7) = PostalAddress.Postcode
+                            gmailIndexRows(i, 8) = PostalAddress.Pobox
+                            gmailIndexRows(i, 9) = PostalAddress.Region
+                            gmailIndexRows(i, 10) = PostalAddress.Country
                             Exit For
                         End If
 
@@ -265,13 +266,13 @@ Partial Public Class Form1
                     For Each PostalAddress As StructuredPostalAddress In contactItem.PostalAddresses
 
                         If PostalAddress.Rel = "http://schemas.google.com/g/2005#work" Then
-                            ouconta1(i, 11) = PostalAddress.Housename
-                            ouconta1(i, 12) = PostalAddress.Street
-                            ouconta1(i, 13) = PostalAddress.City
-                            ouconta1(i, 14) = PostalAddress.Postcode
-                            ouconta1(i, 15) = PostalAddress.Pobox
-                            ouconta1(i, 16) = PostalAddress.Region
-                            ouconta1(i, 17) = PostalAddress.Country
+                            gmailIndexRows(i, 11) = PostalAddress.Housename
+                            gmailIndexRows(i, 12) = PostalAddress.Street
+                            gmailIndexRows(i, 13) = PostalAddress.City
+                            gmailIndexRows(i, 14) = PostalAddress.Postcode
+                            gmailIndexRows(i, 15) = PostalAddress.Pobox
+                            gmailIndexRows(i, 16) = PostalAddress.Region
+                            gmailIndexRows(i, 17) = PostalAddress.Country
                             Exit For
                         End If
                     Next
@@ -290,41 +291,41 @@ Partial Public Class Form1
                     For Each ph As PhoneNumber In contactItem.Phonenumbers
 
                         If pcmobile = False And ph.Rel = "http://schemas.google.com/g/2005#mobile" Then
-                            ouconta1(i, 18) = ph.Value
+                            gmailIndexRows(i, 18) = ph.Value
                             pcmobile = True
                         End If
                         If pccompany = False And ph.Rel = "http://schemas.google.com/g/2005#company_main" Then
-                            ouconta1(i, 40) = ph.Value
+                            gmailIndexRows(i, 40) = ph.Value
                             pccompany = True
                         End If
                         If pcother = False And ph.Rel = "http://schemas.google.com/g/2005#car" Then
-                            ouconta1(i, 42) = ph.Value
+                            gmailIndexRows(i, 42) = ph.Value
                             pcother = True
                         End If
                         If pchome = False And ph.Rel = "http://schemas.google.com/g/2005#home" Then
-                            ouconta1(i, 19) = ph.Value
+                            gmailIndexRows(i, 19) = ph.Value
                             pchome = True
                         Else
                             If pchome1 = False And ph.Rel = "http://schemas.google.com/g/2005#home" Then
-                                ouconta1(i, 20) = ph.Value
+                                gmailIndexRows(i, 20) = ph.Value
                                 pchome1 = True
                             End If
                         End If
                         If pcwork = False And ph.Rel = "http://schemas.google.com/g/2005#work" Then
-                            ouconta1(i, 21) = ph.Value
+                            gmailIndexRows(i, 21) = ph.Value
                             pcwork = True
                         Else
                             If pcwork1 = False And ph.Rel = "http://schemas.google.com/g/2005#work" Then
-                                ouconta1(i, 22) = ph.Value
+                                gmailIndexRows(i, 22) = ph.Value
                                 pcwork1 = True
                             End If
                         End If
                         If pcfx = False And ph.Rel = "http://schemas.google.com/g/2005#work_fax" Then
-                            ouconta1(i, 23) = ph.Value
+                            gmailIndexRows(i, 23) = ph.Value
                             pcfx = True
                         End If
                         If pchomefx = False And ph.Rel = "http://schemas.google.com/g/2005#home_fax" Then
-                            ouconta1(i, 24) = ph.Value
+                            gmailIndexRows(i, 24) = ph.Value
                             pchomefx = True
                         End If
                     Next
@@ -333,23 +334,23 @@ Partial Public Class Form1
                             ' home-page goes to 25 and profile to 37. In both cases the last
                             ' matching link wins.
                             If contactItem.ContactEntry.Websites(j).Rel = "home-page" Then
-                                ouconta1(i, 25) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
+                                gmailIndexRows(i, 25) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
                             End If
                             If contactItem.ContactEntry.Websites(j).Rel = "profile" Then
-                                ouconta1(i, 37) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
+                                gmailIndexRows(i, 37) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
                             End If
                         Next
                     End If
                     ' Column 38 keeps the birthday text as the server returns it.
                     If contactItem.ContactEntry.Birthday <> "" And contactItem.ContactEntry.Birthday IsNot Nothing Then
-                        ouconta1(i, 38) = contactItem.ContactEntry.Birthday
+                        gmailIndexRows(i, 38) = contactItem.ContactEntry.Birthday
                     End If
                     If contactItem.ContactEntry.Events.Count > 0 Then
                         For j As Integer = 0 To contactItem.ContactEntry.Events.Count - 1
                             ' The anniversary is stored as yyyy-MM-dd, for example "2010-06-15".
                             ' If there are several, the last one wins.
                             If contactItem.ContactEntry.Events(j).Relation = "anniversary" Then
-                                ouconta1(i, 39) = contactItem.ContactEntry.Events(j).When.StartTime.ToString("yyyy-MM-dd")
+                                gmailIndexRows(i, 39) = contactItem.ContactEntry.Events(j).When.StartTime.ToString("yyyy-MM-dd")
 
                             End If
                         Next
@@ -358,29 +359,29 @@ Partial Public Class Form1
                         For j As Integer = 0 To contactItem.ContactEntry.Relations.Count - 1
                             ' The last spouse relation wins, in column 41.
                             If contactItem.ContactEntry.Relations(j).Rel = "spouse" Then
-                                ouconta1(i, 41) = contactItem.ContactEntry.Relations(j).Value
+                                gmailIndexRows(i, 41) = contactItem.ContactEntry.Relations(j).Value
 
                             End If
                         Next
                     End If
-                    ouconta1(i, 26) = contactItem.Name.NamePrefix
-                    ouconta1(i, 27) = contactItem.Name.GivenName
-                    ouconta1(i, 28) = contactItem.Name.AdditionalName
-                    ouconta1(i, 29) = contactItem.Name.FamilyName
-                    ouconta1(i, 30) = contactItem.Name.NameSuffix
+                    gmailIndexRows(i, 26) = contactItem.Name.NamePrefix
+                    gmailIndexRows(i, 27) = contactItem.Name.GivenName
+                    gmailIndexRows(i, 28) = contactItem.Name.AdditionalName
+                    gmailIndexRows(i, 29) = contactItem.Name.FamilyName
+                    gmailIndexRows(i, 30) = contactItem.Name.NameSuffix
 
                     If contactItem.ContactEntry.Organizations.Count > 0 Then
-                        ouconta1(i, 31) = contactItem.Organizations(0).Title
-                        ouconta1(i, 32) = contactItem.Organizations(0).Name
-                        nme5(i) = contactItem.Organizations(0).Name
+                        gmailIndexRows(i, 31) = contactItem.Organizations(0).Title
+                        gmailIndexRows(i, 32) = contactItem.Organizations(0).Name
+                        gmailCompanies(i) = contactItem.Organizations(0).Name
                     End If
-                    ouconta1(i, 33) = CType(contactItem, Entry).Content
+                    gmailIndexRows(i, 33) = CType(contactItem, Entry).Content
 
                     For j As Integer = 0 To contactItem.GroupMembership.Count - 1
                         If j <> 0 Then
-                            ouconta1(i, 34) = ouconta1(i, 34) & "," & FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            gmailIndexRows(i, 34) = gmailIndexRows(i, 34) & "," & FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
                         Else
-                            ouconta1(i, 34) = FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            gmailIndexRows(i, 34) = FindGrp(contactItem.GroupMembership(j).HRef.Replace("/base", "/full").Replace("http:", "https:"))
                         End If
                     Next
                     ' i advances only after the whole contact is read, so a failed contact takes
@@ -396,7 +397,7 @@ Partial Public Class Form1
             Next
 
         Catch Grex As GDataRequestException
-            gcf = True
+            gmailFetchFailed = True
         End Try
     End Sub
 

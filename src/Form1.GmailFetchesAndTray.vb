@@ -26,8 +26,8 @@ Partial Public Class Form1
 
 
             f = Nothing
-            ' Each call builds fresh settings and a fresh request from the current O2PAram.
-            Rs = New RequestSettings("Gmail Sync", O2PAram)
+            ' Each call builds fresh settings and a fresh request from the current oauthParameters.
+            Rs = New RequestSettings("Gmail Sync", oauthParameters)
             cr = New ContactsRequest(Rs)
             SetProxy()
 
@@ -43,8 +43,8 @@ Partial Public Class Form1
             Try
                 ' When the first ComboBox4 entry (index 0) is selected, the lookup at -1 throws
                 ' and is swallowed, so the query runs with no group filter and returns every
-                ' contact. Entry j of grptid therefore matches ComboBox4 item j+1.
-                query.Group = grptid(ComboBox4.SelectedIndex - 1)
+                ' contact. Entry j of groupIds therefore matches ComboBox4 item j+1.
+                query.Group = groupIds(ComboBox4.SelectedIndex - 1)
 
             Catch ex1 As IndexOutOfRangeException
 
@@ -52,47 +52,48 @@ Partial Public Class Form1
 
             f = cr.Get(Of Contact)(query)
 
-            ' ary and the progress text use the server's TotalResults, not the count of rows
-            ' actually filled.
-            ary = f.TotalResults
+            ' gmailTotalResults and the progress text use the server's TotalResults, not the count
+            ' of rows actually filled.
+            gmailTotalResults = f.TotalResults
             Dim i As Integer = 1
             cnt = 0
             delcnt = 0
             Dim entry As Contact
             For Each entry In f.Entries
                 Try
-                    ClearRow(ouconta, i)
+                    ClearRow(contactRows, i)
 
                     ' Rows start at 1, so row 0 of every table is never written by a fetch.
-                    ouconta(i, 0) = entry.Name.FullName
+                    contactRows(i, 0) = entry.Name.FullName
 
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
 
                     Refresh2()
-                    nme(i) = entry.Name.FullName
-                    nme1(i) = entry.Name.GivenName
-                    nme1a(i) = entry.Name.AdditionalName
-                    nme1b(i) = entry.Name.FamilyName
+                    gmailFullNames(i) = entry.Name.FullName
+                    gmailGivenNames(i) = entry.Name.GivenName
+                    gmailAdditionalNames(i) = entry.Name.AdditionalName
+                    gmailFamilyNames(i) = entry.Name.FamilyName
 
 
-                    ' ecn2 keeps the Contact object for the same row index as the string tables.
-                    ecn2(i) = entry
+                    ' gmailContacts keeps the Contact object for the same row index as the string
+                    ' tables.
+                    gmailContacts(i) = entry
 
                     If entry.Emails.Count > 0 Then
-                        ouconta(i, 1) = entry.Emails(0).Address
-                        nme2(i) = entry.Emails(0).Address
+                        contactRows(i, 1) = entry.Emails(0).Address
+                        gmailFirstEmails(i) = entry.Emails(0).Address
                     End If
 
                     If entry.Emails.Count > 1 Then
-                        ouconta(i, 2) = entry.Emails(1).Address
+                        contactRows(i, 2) = entry.Emails(1).Address
 
-                        nme3(i) = entry.Emails(1).Address
+                        gmailSecondEmails(i) = entry.Emails(1).Address
                     End If
 
                     If entry.Emails.Count > 2 Then
-                        ouconta(i, 3) = entry.Emails(2).Address
+                        contactRows(i, 3) = entry.Emails(2).Address
 
-                        nme4(i) = entry.Emails(2).Address
+                        gmailThirdEmails(i) = entry.Emails(2).Address
                     End If
 
 
@@ -100,26 +101,26 @@ Partial Public Class Form1
                     ' ignored.
                     For Each item In entry.PostalAddresses
                         If item.Rel = ContactsRelationships.IsHome Then
-                            ouconta(i, 4) = item.Housename
-                            ouconta(i, 5) = item.Street
-                            ouconta(i, 6) = item.City
-                            ouconta(i, 7) = item.Postcode
-                            ouconta(i, 8) = item.Pobox
-                            ouconta(i, 9) = item.Region
-                            ouconta(i, 10) = item.Country
+                            contactRows(i, 4) = item.Housename
+                            contactRows(i, 5) = item.Street
+                            contactRows(i, 6) = item.City
+                            contactRows(i, 7) = item.Postcode
+                            contactRows(i, 8) = item.Pobox
+                            contactRows(i, 9) = item.Region
+                            contactRows(i, 10) = item.Country
                             Exit For
                         End If
                     Next
                     ' Only the first work address is kept (columns 11-17).
                     For Each item In entry.PostalAddresses
                         If item.Rel = ContactsRelationships.IsWork Then
-                            ouconta(i, 11) = item.Housename
-                            ouconta(i, 12) = item.Street
-                            ouconta(i, 13) = item.City
-                            ouconta(i, 14) = item.Postcode
-                            ouconta(i, 15) = item.Pobox
-                            ouconta(i, 16) = item.Region
-                            ouconta(i, 17) = item.Country
+                            contactRows(i, 11) = item.Housename
+                            contactRows(i, 12) = item.Street
+                            contactRows(i, 13) = item.City
+                            contactRows(i, 14) = item.Postcode
+                            contactRows(i, 15) = item.Pobox
+                            contactRows(i, 16) = item.Region
+                            contactRows(i, 17) = item.Country
                             Exit For
                         End If
                     Next
@@ -141,48 +142,48 @@ Partial Public Class Form1
                         ' two each, and later ones are ignored. Columns: 18 mobile, 19/20 home,
                         ' 21/22 work, 23 work fax, 24 home fax, 40 company main, 42 car.
                         If (bmobile = False And No.Rel = "http://schemas.google.com/g/2005#mobile") Then
-                            ouconta(i, 18) = No.Value
+                            contactRows(i, 18) = No.Value
                             bmobile = True
                         End If
 
                         If (bworg = False And No.Rel = "http://schemas.google.com/g/2005#company_main") Then
-                            ouconta(i, 40) = No.Value
+                            contactRows(i, 40) = No.Value
                             bworg = True
 
                         End If
 
 
                         If (bcar = False And No.Rel = "http://schemas.google.com/g/2005#car") Then
-                            ouconta(i, 42) = No.Value
+                            contactRows(i, 42) = No.Value
                             bcar = True
 
                         End If
 
                         If (bh1 = False And No.Rel = "http://schemas.google.com/g/2005#home") Then
-                            ouconta(i, 19) = No.Value
+                            contactRows(i, 19) = No.Value
                             bh1 = True
                         ElseIf (bh2 = False And No.Rel = "http://schemas.google.com/g/2005#home") Then
 
-                            ouconta(i, 20) = No.Value
+                            contactRows(i, 20) = No.Value
                             bh2 = True
                         End If
 
                         If (bw1 = False And No.Rel = "http://schemas.google.com/g/2005#work") Then
-                            ouconta(i, 21) = No.Value
+                            contactRows(i, 21) = No.Value
                             bw1 = True
                         ElseIf (bw2 = False And No.Rel = "http://schemas.google.com/g/2005#work") Then
 
-                            ouconta(i, 22) = No.Value
+                            contactRows(i, 22) = No.Value
                             bw2 = True
                         End If
 
                         If (bwf = False And No.Rel = "http://schemas.google.com/g/2005#work_fax") Then
-                            ouconta(i, 23) = No.Value
+                            contactRows(i, 23) = No.Value
                             bwf = True
                         End If
 
                         If (bhf = False And No.Rel = "http://schemas.google.com/g/2005#home_fax") Then
-                            ouconta(i, 24) = No.Value
+                            contactRows(i, 24) = No.Value
                             bhf = True
                         End If
 
@@ -195,12 +196,12 @@ Partial Public Class Form1
                             ' the last one wins (column 25). Column 37 likewise takes the last
                             ' profile link.
                             If entry.ContactEntry.Websites(k).Rel = "home-page" Then
-                                ouconta(i, 25) = entry.ContactEntry.Websites(k).Href
+                                contactRows(i, 25) = entry.ContactEntry.Websites(k).Href
 
 
                             End If
                             If entry.ContactEntry.Websites(k).Rel = "profile" Then
-                                ouconta(i, 37) = entry.ContactEntry.Websites(k).Href
+                                contactRows(i, 37) = entry.ContactEntry.Websites(k).Href
 
 
                             End If
@@ -210,7 +211,7 @@ Partial Public Class Form1
                     ' The birthday is copied only when it is non-empty. VB treats Nothing as equal
                     ' to "" in this comparison.
                     If (entry.ContactEntry.Birthday = "" = False And entry.ContactEntry.Birthday Is Nothing = False) Then
-                        ouconta(i, 38) = entry.ContactEntry.Birthday
+                        contactRows(i, 38) = entry.ContactEntry.Birthday
 
                     End If
 
@@ -221,7 +222,7 @@ Partial Public Class Form1
                             ' The last anniversary event wins. It is stored as yyyy-MM-dd text,
                             ' e.g. 2010-06-15.
                             If entry.ContactEntry.Events(k).Relation = "anniversary" Then
-                                ouconta(i, 39) = entry.ContactEntry.Events(k).When.StartTime.ToString("yyyy-MM-dd")
+                                contactRows(i, 39) = entry.ContactEntry.Events(k).When.StartTime.ToString("yyyy-MM-dd")
 
 
                             End If
@@ -234,7 +235,7 @@ Partial Public Class Form1
 
                             ' The last spouse relation wins (column 41).
                             If entry.ContactEntry.Relations(k).Rel = "spouse" Then
-                                ouconta(i, 41) = entry.ContactEntry.Relations(k).Value
+                                contactRows(i, 41) = entry.ContactEntry.Relations(k).Value
 
 
                             End If
@@ -244,32 +245,32 @@ Partial Public Class Form1
 
                     ' Columns 26-30 hold the name parts: prefix, given, additional, family,
                     ' suffix.
-                    ouconta(i, 26) = entry.Name.NamePrefix
-                    ouconta(i, 27) = entry.Name.GivenName
-                    ouconta(i, 28) = entry.Name.AdditionalName
-                    ouconta(i, 29) = entry.Name.FamilyName
-                    ouconta(i, 30) = entry.Name.NameSuffix
+                    contactRows(i, 26) = entry.Name.NamePrefix
+                    contactRows(i, 27) = entry.Name.GivenName
+                    contactRows(i, 28) = entry.Name.AdditionalName
+                    contactRows(i, 29) = entry.Name.FamilyName
+                    contactRows(i, 30) = entry.Name.NameSuffix
 
                     ' Only the first organisation is used: 31 title, 32 company name. The name is
-                    ' also copied to nme5.
+                    ' also copied to gmailCompanies.
                     If entry.ContactEntry.Organizations.Count > 0 Then
-                        ouconta(i, 31) = entry.Organizations(0).Title
-                        ouconta(i, 32) = entry.Organizations(0).Name
+                        contactRows(i, 31) = entry.Organizations(0).Title
+                        contactRows(i, 32) = entry.Organizations(0).Name
 
-                        nme5(i) = entry.Organizations(0).Name
+                        gmailCompanies(i) = entry.Organizations(0).Name
                     End If
 
 
                     ' Column 33 holds the contact's notes text.
-                    ouconta(i, 33) = entry.Content
+                    contactRows(i, 33) = entry.Content
                     For qw As Integer = 0 To entry.GroupMembership.Count - 1
                         If qw <> 0 Then
                             ' Each membership href is rewritten to the https "/full" form before
                             ' lookup. The names are comma-joined with no leading comma, e.g.
                             ' "Friends,Family".
-                            ouconta(i, 34) += "," & FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            contactRows(i, 34) += "," & FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
                         Else
-                            ouconta(i, 34) = FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            contactRows(i, 34) = FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
 
                         End If
 
@@ -299,13 +300,13 @@ Partial Public Class Form1
 
 
         Catch exx1 As IndexOutOfRangeException
-            gcf = True
+            gmailFetchFailed = True
 
         Catch exs2 As SystemException
-            gcf = True
+            gmailFetchFailed = True
 
         Catch er As GDataRequestException
-            gcf = True
+            gmailFetchFailed = True
 
         End Try
     End Sub
@@ -322,7 +323,7 @@ Partial Public Class Form1
 
 
             f = Nothing
-            Rs = New RequestSettings("Gmail Sync", O2PAram)
+            Rs = New RequestSettings("Gmail Sync", oauthParameters)
             cr = New ContactsRequest(Rs)
             SetProxy()
 
@@ -331,7 +332,7 @@ Partial Public Class Form1
 
             f = cr.GetContacts()
 
-            ary = f.TotalResults
+            gmailTotalResults = f.TotalResults
             Dim i As Integer = 1
             cnt = 0
             delcnt = 0
@@ -339,59 +340,59 @@ Partial Public Class Form1
 
             For Each entry In f.Entries
                 Try
-                    ClearRow(ouconta1, i)
+                    ClearRow(gmailIndexRows, i)
 
-                    ouconta1(i, 0) = entry.Name.FullName
+                    gmailIndexRows(i, 0) = entry.Name.FullName
 
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
 
                     Refresh2()
-                    nme(i) = entry.Name.FullName
-                    nme1(i) = entry.Name.GivenName
-                    nme1a(i) = entry.Name.AdditionalName
-                    nme1b(i) = entry.Name.FamilyName
+                    gmailFullNames(i) = entry.Name.FullName
+                    gmailGivenNames(i) = entry.Name.GivenName
+                    gmailAdditionalNames(i) = entry.Name.AdditionalName
+                    gmailFamilyNames(i) = entry.Name.FamilyName
 
-                    ecn2(i) = entry
+                    gmailContacts(i) = entry
 
                     If entry.Emails.Count > 0 Then
-                        ouconta1(i, 1) = entry.Emails(0).Address
-                        nme2(i) = entry.Emails(0).Address
+                        gmailIndexRows(i, 1) = entry.Emails(0).Address
+                        gmailFirstEmails(i) = entry.Emails(0).Address
                     End If
 
                     If entry.Emails.Count > 1 Then
-                        ouconta1(i, 2) = entry.Emails(1).Address
+                        gmailIndexRows(i, 2) = entry.Emails(1).Address
 
-                        nme3(i) = entry.Emails(1).Address
+                        gmailSecondEmails(i) = entry.Emails(1).Address
                     End If
 
                     If entry.Emails.Count > 2 Then
-                        ouconta1(i, 3) = entry.Emails(2).Address
+                        gmailIndexRows(i, 3) = entry.Emails(2).Address
 
-                        nme4(i) = entry.Emails(2).Address
+                        gmailThirdEmails(i) = entry.Emails(2).Address
                     End If
 
 
                     For Each item In entry.PostalAddresses
                         If item.Rel = ContactsRelationships.IsHome Then
-                            ouconta1(i, 4) = item.Housename
-                            ouconta1(i, 5) = item.Street
-                            ouconta1(i, 6) = item.City
-                            ouconta1(i, 7) = item.Postcode
-                            ouconta1(i, 8) = item.Pobox
-                            ouconta1(i, 9) = item.Region
-                            ouconta1(i, 10) = item.Country
+                            gmailIndexRows(i, 4) = item.Housename
+                            gmailIndexRows(i, 5) = item.Street
+                            gmailIndexRows(i, 6) = item.City
+                            gmailIndexRows(i, 7) = item.Postcode
+                            gmailIndexRows(i, 8) = item.Pobox
+                            gmailIndexRows(i, 9) = item.Region
+                            gmailIndexRows(i, 10) = item.Country
                             Exit For
                         End If
                     Next
                     For Each item In entry.PostalAddresses
                         If item.Rel = ContactsRelationships.IsWork Then
-                            ouconta1(i, 11) = item.Housename
-                            ouconta1(i, 12) = item.Street
-                            ouconta1(i, 13) = item.City
-                            ouconta1(i, 14) = item.Postcode
-                            ouconta1(i, 15) = item.Pobox
-                            ouconta1(i, 16) = item.Region
-                            ouconta1(i, 17) = item.Country
+                            gmailIndexRows(i, 11) = item.Housename
+                            gmailIndexRows(i, 12) = item.Street
+                            gmailIndexRows(i, 13) = item.City
+                            gmailIndexRows(i, 14) = item.Postcode
+                            gmailIndexRows(i, 15) = item.Pobox
+                            gmailIndexRows(i, 16) = item.Region
+                            gmailIndexRows(i, 17) = item.Country
                             Exit For
                         End If
                     Next
@@ -410,36 +411,36 @@ Partial Public Class Form1
                         ' Same column layout as the group fetch, but company main (40) and car
                         ' (42) are not read here.
                         If (bmobile = False And No.Rel = "http://schemas.google.com/g/2005#mobile") Then
-                            ouconta1(i, 18) = No.Value
+                            gmailIndexRows(i, 18) = No.Value
                             bmobile = True
                         End If
 
 
                         If (bh1 = False And No.Rel = "http://schemas.google.com/g/2005#home") Then
-                            ouconta1(i, 19) = No.Value
+                            gmailIndexRows(i, 19) = No.Value
                             bh1 = True
                         ElseIf (bh2 = False And No.Rel = "http://schemas.google.com/g/2005#home") Then
 
-                            ouconta1(i, 20) = No.Value
+                            gmailIndexRows(i, 20) = No.Value
                             bh2 = True
                         End If
 
                         If (bw1 = False And No.Rel = "http://schemas.google.com/g/2005#work") Then
-                            ouconta1(i, 21) = No.Value
+                            gmailIndexRows(i, 21) = No.Value
                             bw1 = True
                         ElseIf (bw2 = False And No.Rel = "http://schemas.google.com/g/2005#work") Then
 
-                            ouconta1(i, 22) = No.Value
+                            gmailIndexRows(i, 22) = No.Value
                             bw2 = True
                         End If
 
                         If (bwf = False And No.Rel = "http://schemas.google.com/g/2005#work_fax") Then
-                            ouconta1(i, 23) = No.Value
+                            gmailIndexRows(i, 23) = No.Value
                             bwf = True
                         End If
 
                         If (bhf = False And No.Rel = "http://schemas.google.com/g/2005#home_fax") Then
-                            ouconta1(i, 24) = No.Value
+                            gmailIndexRows(i, 24) = No.Value
                             bhf = True
                         End If
 
@@ -449,7 +450,7 @@ Partial Public Class Form1
                         For k As Integer = 0 To entry.ContactEntry.Websites.Count - 1
 
                             If entry.ContactEntry.Websites(k).Rel = "home-page" Then
-                                ouconta1(i, 25) = entry.ContactEntry.Websites(k).Href
+                                gmailIndexRows(i, 25) = entry.ContactEntry.Websites(k).Href
 
 
                             End If
@@ -457,26 +458,26 @@ Partial Public Class Form1
                         Next
                     End If
 
-                    ouconta1(i, 26) = entry.Name.NamePrefix
-                    ouconta1(i, 27) = entry.Name.GivenName
-                    ouconta1(i, 28) = entry.Name.AdditionalName
-                    ouconta1(i, 29) = entry.Name.FamilyName
-                    ouconta1(i, 30) = entry.Name.NameSuffix
+                    gmailIndexRows(i, 26) = entry.Name.NamePrefix
+                    gmailIndexRows(i, 27) = entry.Name.GivenName
+                    gmailIndexRows(i, 28) = entry.Name.AdditionalName
+                    gmailIndexRows(i, 29) = entry.Name.FamilyName
+                    gmailIndexRows(i, 30) = entry.Name.NameSuffix
 
                     If entry.ContactEntry.Organizations.Count > 0 Then
-                        ouconta1(i, 31) = entry.Organizations(0).Title
-                        ouconta1(i, 32) = entry.Organizations(0).Name
+                        gmailIndexRows(i, 31) = entry.Organizations(0).Title
+                        gmailIndexRows(i, 32) = entry.Organizations(0).Name
 
-                        nme5(i) = entry.Organizations(0).Name
+                        gmailCompanies(i) = entry.Organizations(0).Name
                     End If
 
 
-                    ouconta1(i, 33) = entry.Content
+                    gmailIndexRows(i, 33) = entry.Content
                     For qw As Integer = 0 To entry.GroupMembership.Count - 1
                         If qw <> 0 Then
-                            ouconta1(i, 34) += "," & FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            gmailIndexRows(i, 34) += "," & FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
                         Else
-                            ouconta1(i, 34) = FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
+                            gmailIndexRows(i, 34) = FindGrp(entry.GroupMembership(qw).HRef.Replace("/base", "/full").Replace("http:", "https:"))
 
                         End If
 
@@ -498,18 +499,19 @@ Partial Public Class Form1
 
 
         Catch ex As CaptchaRequiredException
-            ' Sign-in and connection failures set gcf so callers can tell that this fetch failed.
+            ' Sign-in and connection failures set gmailFetchFailed so callers can tell that this
+            ' fetch failed.
             MessageBox.Show("Check Gmail Username .. " & ex.Message)
-            gcf = True
+            gmailFetchFailed = True
 
         Catch exx As InvalidCredentialsException
             MessageBox.Show("Check Username and Password. Save Settings. Try again.. " & exx.Message)
-            gcf = True
+            gmailFetchFailed = True
 
         Catch ee As GDataRequestException
             Contact_Sync_Login.Dispose()
             MessageBox.Show("Check Firewall \ Network Settings.Cannot Connect to Server.. " & ee.Message)
-            gcf = True
+            gmailFetchFailed = True
 
         End Try
     End Sub
@@ -612,7 +614,7 @@ Partial Public Class Form1
         ' Assumes at least 10000 rows and 43 columns, and resets them all.
         For i As Integer = 0 To 9999
             For k As Integer = 0 To 42
-                ouconta(i, k) = ""
+                contactRows(i, k) = ""
             Next
 
         Next
@@ -625,27 +627,27 @@ Partial Public Class Form1
         For i As Integer = 0 To 9999
 
             For k As Integer = 0 To 42
-                ouconta1(i, k) = ""
+                gmailIndexRows(i, k) = ""
             Next
-            nme(i) = ""
-            nme1(i) = ""
-            nme1a(i) = ""
-            nme1b(i) = ""
+            gmailFullNames(i) = ""
+            gmailGivenNames(i) = ""
+            gmailAdditionalNames(i) = ""
+            gmailFamilyNames(i) = ""
             nme1c(i) = ""
-            nme2(i) = ""
-            nme3(i) = ""
-            nme4(i) = ""
-            nme5(i) = ""
+            gmailFirstEmails(i) = ""
+            gmailSecondEmails(i) = ""
+            gmailThirdEmails(i) = ""
+            gmailCompanies(i) = ""
 
-            nme6a(i) = ""
-            nme6b(i) = ""
-            nme6c(i) = ""
-            ecn2(i) = Nothing
+            outlookFirstNames(i) = ""
+            outlookMiddleNames(i) = ""
+            outlookLastNames(i) = ""
+            gmailContacts(i) = Nothing
             ecn3(i) = Nothing
-            ' ecn7 is kept when runtes is 2 and sfr still equals the ComboBox1 selection.
-            ' Otherwise it is cleared with the rest.
-            If Not (runtes = 2 And sfr = ComboBox1.SelectedIndex) Then
-                ecn7(i) = Nothing
+            ' outlookEntryIds is kept when currentProfile is 2 and savedFolderIndex still equals the
+            ' ComboBox1 selection. Otherwise it is cleared with the rest.
+            If Not (currentProfile = 2 And savedFolderIndex = ComboBox1.SelectedIndex) Then
+                outlookEntryIds(i) = Nothing
             End If
 
         Next
@@ -661,10 +663,10 @@ Partial Public Class Form1
         For k As Integer = 0 To 42
             table(i, k) = ""
         Next
-        nme2(i) = ""
-        nme3(i) = ""
-        nme4(i) = ""
-        nme5(i) = ""
+        gmailFirstEmails(i) = ""
+        gmailSecondEmails(i) = ""
+        gmailThirdEmails(i) = ""
+        gmailCompanies(i) = ""
     End Sub
 
 

@@ -15,10 +15,10 @@ Partial Public Class Form1
 
     Dim groupbox1_height As Integer
     Dim groupbox2_height, groupbox3_height, groupbox4_height, groupbox5_height, groupbox6_height, groupbox7_height, groupbox8_height, groupbox9_height As Integer
-    Dim FoldO As String
-    Dim Foldi As String
-    Dim FoldO2 As String
-    Dim Foldi2 As String
+    Dim savedFolder As String
+    Dim savedFolderId As String
+    Dim savedFolder2 As String
+    Dim savedFolderId2 As String
 
     Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
     Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
@@ -50,13 +50,13 @@ Partial Public Class Form1
         LoadSchedinfo()
 
         Try
-            If Not FoldO Is Nothing And Not Foldi Is Nothing Then
+            If Not savedFolder Is Nothing And Not savedFolderId Is Nothing Then
                 ' Setting this raises SelectedIndexChanged, which copies the index into ComboBox2.
                 ' A saved folder that is no longer listed gives -1, which clears the selection.
-                ComboBox1.SelectedIndex = ComboBox1.Items.IndexOf(FoldO)
+                ComboBox1.SelectedIndex = ComboBox1.Items.IndexOf(savedFolder)
             End If
-            If Not FoldO2 Is Nothing And Not Foldi2 Is Nothing Then
-                ComboBox5.SelectedIndex = ComboBox5.Items.IndexOf(FoldO2)
+            If Not savedFolder2 Is Nothing And Not savedFolderId2 Is Nothing Then
+                ComboBox5.SelectedIndex = ComboBox5.Items.IndexOf(savedFolder2)
             End If
         Catch ex As Runtime.InteropServices.COMException
         Catch ex2 As NullReferenceException

@@ -15,7 +15,7 @@ Partial Public Class Form1
     Dim CNT_OK As Integer 'counter used to display how many contacts have been synced
 
     ''' <summary>
-    ''' Reads Outlook contacts into ouconta and the name and EntryID arrays, one row per contact
+    ''' Reads Outlook contacts into contactRows and the name and EntryID arrays, one row per contact
     ''' starting at row 1, so row 0 is never filled. It always returns 1. On return, cnt holds the
     ''' number of the last filled row.
     ''' </summary>
@@ -71,52 +71,52 @@ Partial Public Class Form1
                                 ' Repaints the form inside the loop so Label4 shows progress such
                                 ' as "Fetching Outlook Contact 3/40".
                                 Refresh2() 'the refresh is good to show the linecounter in label4 when fetching from outlook
-                                ouconta(cnt_fix, 0) = Olc.FullName
-                                ouconta(cnt_fix, 27) = Olc.FirstName
-                                ouconta(cnt_fix, 28) = Olc.MiddleName
-                                ouconta(cnt_fix, 29) = Olc.LastName
-                                ecn7(cnt_fix) = Olc.EntryID
-                                nme6a(cnt_fix) = Olc.FirstName
-                                nme6b(cnt_fix) = Olc.MiddleName
-                                nme6c(cnt_fix) = Olc.LastName
-                                ouconta(cnt_fix, 1) = Olc.Email1Address
-                                ouconta(cnt_fix, 2) = Olc.Email2Address
-                                ouconta(cnt_fix, 3) = Olc.Email3Address
-                                ouconta(cnt_fix, 4) = Olc.HomeAddress
-                                ouconta(cnt_fix, 5) = Olc.HomeAddressStreet
-                                ouconta(cnt_fix, 6) = Olc.HomeAddressCity
-                                ouconta(cnt_fix, 7) = Olc.HomeAddressPostalCode
-                                ouconta(cnt_fix, 8) = Olc.HomeAddressPostOfficeBox
-                                ouconta(cnt_fix, 9) = Olc.HomeAddressState
-                                ouconta(cnt_fix, 10) = Olc.HomeAddressCountry
-                                ouconta(cnt_fix, 11) = Olc.BusinessAddress
-                                ouconta(cnt_fix, 12) = Olc.BusinessAddressStreet
-                                ouconta(cnt_fix, 13) = Olc.BusinessAddressCity
-                                ouconta(cnt_fix, 14) = Olc.BusinessAddressPostalCode
-                                ouconta(cnt_fix, 15) = Olc.BusinessAddressPostOfficeBox
-                                ouconta(cnt_fix, 16) = Olc.BusinessAddressState
-                                ouconta(cnt_fix, 17) = Olc.BusinessAddressCountry
-                                ouconta(cnt_fix, 18) = Olc.MobileTelephoneNumber
-                                ouconta(cnt_fix, 19) = Olc.HomeTelephoneNumber
-                                ouconta(cnt_fix, 20) = Olc.Home2TelephoneNumber
-                                ouconta(cnt_fix, 21) = Olc.BusinessTelephoneNumber
-                                ouconta(cnt_fix, 22) = Olc.Business2TelephoneNumber
-                                ouconta(cnt_fix, 23) = Olc.BusinessFaxNumber
-                                ouconta(cnt_fix, 24) = Olc.HomeFaxNumber
+                                contactRows(cnt_fix, 0) = Olc.FullName
+                                contactRows(cnt_fix, 27) = Olc.FirstName
+                                contactRows(cnt_fix, 28) = Olc.MiddleName
+                                contactRows(cnt_fix, 29) = Olc.LastName
+                                outlookEntryIds(cnt_fix) = Olc.EntryID
+                                outlookFirstNames(cnt_fix) = Olc.FirstName
+                                outlookMiddleNames(cnt_fix) = Olc.MiddleName
+                                outlookLastNames(cnt_fix) = Olc.LastName
+                                contactRows(cnt_fix, 1) = Olc.Email1Address
+                                contactRows(cnt_fix, 2) = Olc.Email2Address
+                                contactRows(cnt_fix, 3) = Olc.Email3Address
+                                contactRows(cnt_fix, 4) = Olc.HomeAddress
+                                contactRows(cnt_fix, 5) = Olc.HomeAddressStreet
+                                contactRows(cnt_fix, 6) = Olc.HomeAddressCity
+                                contactRows(cnt_fix, 7) = Olc.HomeAddressPostalCode
+                                contactRows(cnt_fix, 8) = Olc.HomeAddressPostOfficeBox
+                                contactRows(cnt_fix, 9) = Olc.HomeAddressState
+                                contactRows(cnt_fix, 10) = Olc.HomeAddressCountry
+                                contactRows(cnt_fix, 11) = Olc.BusinessAddress
+                                contactRows(cnt_fix, 12) = Olc.BusinessAddressStreet
+                                contactRows(cnt_fix, 13) = Olc.BusinessAddressCity
+                                contactRows(cnt_fix, 14) = Olc.BusinessAddressPostalCode
+                                contactRows(cnt_fix, 15) = Olc.BusinessAddressPostOfficeBox
+                                contactRows(cnt_fix, 16) = Olc.BusinessAddressState
+                                contactRows(cnt_fix, 17) = Olc.BusinessAddressCountry
+                                contactRows(cnt_fix, 18) = Olc.MobileTelephoneNumber
+                                contactRows(cnt_fix, 19) = Olc.HomeTelephoneNumber
+                                contactRows(cnt_fix, 20) = Olc.Home2TelephoneNumber
+                                contactRows(cnt_fix, 21) = Olc.BusinessTelephoneNumber
+                                contactRows(cnt_fix, 22) = Olc.Business2TelephoneNumber
+                                contactRows(cnt_fix, 23) = Olc.BusinessFaxNumber
+                                contactRows(cnt_fix, 24) = Olc.HomeFaxNumber
                                 ' VB string equality treats Nothing as "", so a contact with no
                                 ' web page stores "" in column 25 rather than Nothing.
                                 If Not Olc.WebPage = "" Then
-                                    ouconta(cnt_fix, 25) = Olc.WebPage
+                                    contactRows(cnt_fix, 25) = Olc.WebPage
                                 Else
-                                    ouconta(cnt_fix, 25) = ""
+                                    contactRows(cnt_fix, 25) = ""
                                 End If
-                                ouconta(cnt_fix, 26) = Olc.Title
-                                ouconta(cnt_fix, 30) = Olc.Suffix
-                                ouconta(cnt_fix, 31) = Olc.JobTitle
-                                ouconta(cnt_fix, 32) = Olc.CompanyName
-                                ouconta(cnt_fix, 33) = Olc.Body
-                                ouconta(cnt_fix, 34) = Olc.Categories
-                                ouconta(cnt_fix, 36) = Olc.FileAs
+                                contactRows(cnt_fix, 26) = Olc.Title
+                                contactRows(cnt_fix, 30) = Olc.Suffix
+                                contactRows(cnt_fix, 31) = Olc.JobTitle
+                                contactRows(cnt_fix, 32) = Olc.CompanyName
+                                contactRows(cnt_fix, 33) = Olc.Body
+                                contactRows(cnt_fix, 34) = Olc.Categories
+                                contactRows(cnt_fix, 36) = Olc.FileAs
                                 ' cnt is updated after each stored row, so it stays on the last
                                 ' good row even when a later item throws.
                                 cnt = cnt_fix
@@ -163,50 +163,50 @@ Partial Public Class Form1
                             Try ' Check Again for Item
                                 If Not Olc Is Nothing Then
                                     cnt_fix = cnt_fix + 1
-                                    ouconta(cnt_fix, 0) = Olc.FullName
-                                    ouconta(cnt_fix, 27) = Olc.FirstName
-                                    ouconta(cnt_fix, 28) = Olc.MiddleName
-                                    ouconta(cnt_fix, 29) = Olc.LastName
-                                    ecn7(cnt_fix) = Olc.EntryID
-                                    nme6a(cnt_fix) = Olc.FirstName
-                                    nme6b(cnt_fix) = Olc.MiddleName
-                                    nme6c(cnt_fix) = Olc.LastName
-                                    ouconta(cnt_fix, 1) = Olc.Email1Address
-                                    ouconta(cnt_fix, 2) = Olc.Email2Address
-                                    ouconta(cnt_fix, 3) = Olc.Email3Address
-                                    ouconta(cnt_fix, 4) = Olc.HomeAddress
-                                    ouconta(cnt_fix, 5) = Olc.HomeAddressStreet
-                                    ouconta(cnt_fix, 6) = Olc.HomeAddressCity
-                                    ouconta(cnt_fix, 7) = Olc.HomeAddressPostalCode
-                                    ouconta(cnt_fix, 8) = Olc.HomeAddressPostOfficeBox
-                                    ouconta(cnt_fix, 9) = Olc.HomeAddressState
-                                    ouconta(cnt_fix, 10) = Olc.HomeAddressCountry
-                                    ouconta(cnt_fix, 11) = Olc.BusinessAddress
-                                    ouconta(cnt_fix, 12) = Olc.BusinessAddressStreet
-                                    ouconta(cnt_fix, 13) = Olc.BusinessAddressCity
-                                    ouconta(cnt_fix, 14) = Olc.BusinessAddressPostalCode
-                                    ouconta(cnt_fix, 15) = Olc.BusinessAddressPostOfficeBox
-                                    ouconta(cnt_fix, 16) = Olc.BusinessAddressState
-                                    ouconta(cnt_fix, 17) = Olc.BusinessAddressCountry
-                                    ouconta(cnt_fix, 18) = Olc.MobileTelephoneNumber
-                                    ouconta(cnt_fix, 19) = Olc.HomeTelephoneNumber
-                                    ouconta(cnt_fix, 20) = Olc.Home2TelephoneNumber
-                                    ouconta(cnt_fix, 21) = Olc.BusinessTelephoneNumber
-                                    ouconta(cnt_fix, 22) = Olc.Business2TelephoneNumber
-                                    ouconta(cnt_fix, 23) = Olc.BusinessFaxNumber
-                                    ouconta(cnt_fix, 24) = Olc.HomeFaxNumber
+                                    contactRows(cnt_fix, 0) = Olc.FullName
+                                    contactRows(cnt_fix, 27) = Olc.FirstName
+                                    contactRows(cnt_fix, 28) = Olc.MiddleName
+                                    contactRows(cnt_fix, 29) = Olc.LastName
+                                    outlookEntryIds(cnt_fix) = Olc.EntryID
+                                    outlookFirstNames(cnt_fix) = Olc.FirstName
+                                    outlookMiddleNames(cnt_fix) = Olc.MiddleName
+                                    outlookLastNames(cnt_fix) = Olc.LastName
+                                    contactRows(cnt_fix, 1) = Olc.Email1Address
+                                    contactRows(cnt_fix, 2) = Olc.Email2Address
+                                    contactRows(cnt_fix, 3) = Olc.Email3Address
+                                    contactRows(cnt_fix, 4) = Olc.HomeAddress
+                                    contactRows(cnt_fix, 5) = Olc.HomeAddressStreet
+                                    contactRows(cnt_fix, 6) = Olc.HomeAddressCity
+                                    contactRows(cnt_fix, 7) = Olc.HomeAddressPostalCode
+                                    contactRows(cnt_fix, 8) = Olc.HomeAddressPostOfficeBox
+                                    contactRows(cnt_fix, 9) = Olc.HomeAddressState
+                                    contactRows(cnt_fix, 10) = Olc.HomeAddressCountry
+                                    contactRows(cnt_fix, 11) = Olc.BusinessAddress
+                                    contactRows(cnt_fix, 12) = Olc.BusinessAddressStreet
+                                    contactRows(cnt_fix, 13) = Olc.BusinessAddressCity
+                                    contactRows(cnt_fix, 14) = Olc.BusinessAddressPostalCode
+                                    contactRows(cnt_fix, 15) = Olc.BusinessAddressPostOfficeBox
+                                    contactRows(cnt_fix, 16) = Olc.BusinessAddressState
+                                    contactRows(cnt_fix, 17) = Olc.BusinessAddressCountry
+                                    contactRows(cnt_fix, 18) = Olc.MobileTelephoneNumber
+                                    contactRows(cnt_fix, 19) = Olc.HomeTelephoneNumber
+                                    contactRows(cnt_fix, 20) = Olc.Home2TelephoneNumber
+                                    contactRows(cnt_fix, 21) = Olc.BusinessTelephoneNumber
+                                    contactRows(cnt_fix, 22) = Olc.Business2TelephoneNumber
+                                    contactRows(cnt_fix, 23) = Olc.BusinessFaxNumber
+                                    contactRows(cnt_fix, 24) = Olc.HomeFaxNumber
                                     If Not Olc.WebPage = "" Then
-                                        ouconta(cnt_fix, 25) = Olc.WebPage
+                                        contactRows(cnt_fix, 25) = Olc.WebPage
                                     Else
-                                        ouconta(cnt_fix, 25) = ""
+                                        contactRows(cnt_fix, 25) = ""
                                     End If
-                                    ouconta(cnt_fix, 26) = Olc.Title
-                                    ouconta(cnt_fix, 30) = Olc.Suffix
-                                    ouconta(cnt_fix, 31) = Olc.JobTitle
-                                    ouconta(cnt_fix, 32) = Olc.CompanyName
-                                    ouconta(cnt_fix, 33) = Olc.Body
-                                    ouconta(cnt_fix, 34) = Olc.Categories
-                                    ouconta(cnt_fix, 36) = Olc.FileAs
+                                    contactRows(cnt_fix, 26) = Olc.Title
+                                    contactRows(cnt_fix, 30) = Olc.Suffix
+                                    contactRows(cnt_fix, 31) = Olc.JobTitle
+                                    contactRows(cnt_fix, 32) = Olc.CompanyName
+                                    contactRows(cnt_fix, 33) = Olc.Body
+                                    contactRows(cnt_fix, 34) = Olc.Categories
+                                    contactRows(cnt_fix, 36) = Olc.FileAs
                                     cnt = cnt_fix
                                     If Not Olc Is Nothing Then
                                         System.Runtime.InteropServices.Marshal.ReleaseComObject(Olc)

@@ -8,22 +8,22 @@ Partial Public Class Form1
     Friend WithEvents ComboBox1 As System.Windows.Forms.ComboBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
 
-    Dim ouconta(9999, 42) As String
-    Dim nme6a(9999) As String
-    Dim nme6b(9999) As String
-    Dim nme6c(9999) As String
-    Dim ecn7(9999) As String
+    Dim contactRows(9999, 42) As String
+    Dim outlookFirstNames(9999) As String
+    Dim outlookMiddleNames(9999) As String
+    Dim outlookLastNames(9999) As String
+    Dim outlookEntryIds(9999) As String
     Dim cnt As Integer
 
     ''' <summary>
     ''' Reads Outlook contacts into the form's arrays, one row per contact, and always returns 1.
-    ''' Rows start at 1, and row 0 is never written. ouconta and the name arrays must already be
+    ''' Rows start at 1, and row 0 is never written. contactRows and the name arrays must already be
     ''' large enough for every contact read, because nothing here resizes them.
     ''' </summary>
     Function GetAllOutlookContacts()
         Dim i3, ContKtr As Integer
         ContKtr = 1
-        Dim ary(2) As String
+        Dim folderIds(2) As String
         Dim lastfieldname As String
         Dim ContactItem As Outlook.ContactItem
         Dim MyFolder As Outlook.MAPIFolder
@@ -47,10 +47,10 @@ Partial Public Class Form1
         ' Any value other than "All Contacts" reads only the folder selected in ComboBox2.
         If ComboBox1.Text <> "All Contacts" Then
             ' The entry must contain the folder entry ID and the store ID separated by a comma.
-            ' Without a comma, ary(1) is out of range. Errors from GetFolderFromID are not caught
-            ' in this method.
-            ary = ComboBox2.Text.Split(",")
-            MyFolder = myNameSpace.GetFolderFromID(ary(0), ary(1))
+            ' Without a comma, folderIds(1) is out of range. Errors from GetFolderFromID are not
+            ' caught in this method.
+            folderIds = ComboBox2.Text.Split(",")
+            MyFolder = myNameSpace.GetFolderFromID(folderIds(0), folderIds(1))
             ClearArray()
             cnt = 0
 
@@ -72,103 +72,104 @@ Partial Public Class Form1
                                 ' names the last field that was read, so the next field in this
                                 ' order is the one that failed.
                                 lastfieldname = "start"
-                                ' Column layout of ouconta: 0 full name, 1-3 e-mails, 4-10 home
+                                ' Column layout of contactRows: 0 full name, 1-3 e-mails, 4-10 home
                                 ' address, 11-17 business address, 18-24 phones and faxes, 25 web
                                 ' page, 26 title, 27-29 first/middle/last, 30 suffix, 31 job
                                 ' title, 32 company, 33 notes, 34 categories, 36 file-as. Column
                                 ' 35 is not written here. Any code that reads these columns
                                 ' depends on this order.
-                                ouconta(i3, 0) = ContactItem.FullName
+                                contactRows(i3, 0) = ContactItem.FullName
                                 lastfieldname = "fullname"
-                                ouconta(i3, 27) = ContactItem.FirstName
+                                contactRows(i3, 27) = ContactItem.FirstName
                                 lastfieldname = "firstname"
-                                ouconta(i3, 28) = ContactItem.MiddleName
+                                contactRows(i3, 28) = ContactItem.MiddleName
                                 lastfieldname = "middle name"
-                                ouconta(i3, 29) = ContactItem.LastName
+                                contactRows(i3, 29) = ContactItem.LastName
                                 lastfieldname = "lastname"
-                                ' ecn7, nme6a, nme6b and nme6c use the same row index as ouconta,
-                                ' so row i3 in every array refers to the same contact.
-                                ecn7(i3) = ContactItem.EntryID
+                                ' outlookEntryIds, outlookFirstNames, outlookMiddleNames and
+                                ' outlookLastNames use the same row index as contactRows, so row i3
+                                ' in every array refers to the same contact.
+                                outlookEntryIds(i3) = ContactItem.EntryID
                                 lastfieldname = "contact"
-                                nme6a(i3) = ContactItem.FirstName
+                                outlookFirstNames(i3) = ContactItem.FirstName
                                 lastfieldname = "nmfirstname"
-                                nme6b(i3) = ContactItem.MiddleName
+                                outlookMiddleNames(i3) = ContactItem.MiddleName
                                 lastfieldname = "nmmoddlename"
-                                nme6c(i3) = ContactItem.LastName
+                                outlookLastNames(i3) = ContactItem.LastName
                                 lastfieldname = "nmlastname"
-                                ouconta(i3, 1) = ContactItem.Email1Address
+                                contactRows(i3, 1) = ContactItem.Email1Address
                                 lastfieldname = "email1address"
-                                ouconta(i3, 2) = ContactItem.Email2Address
+                                contactRows(i3, 2) = ContactItem.Email2Address
                                 lastfieldname = "email2address"
 
-                                ouconta(i3, 3) = ContactItem.Email3Address
+                                contactRows(i3, 3) = ContactItem.Email3Address
                                 lastfieldname = "email3address"
-                                ouconta(i3, 4) = ContactItem.HomeAddress
+                                contactRows(i3, 4) = ContactItem.HomeAddress
                                 lastfieldname = "homeaddress"
-                                ouconta(i3, 5) = ContactItem.HomeAddressStreet
+                                contactRows(i3, 5) = ContactItem.HomeAddressStreet
                                 lastfieldname = "homeaddressst"
-                                ouconta(i3, 6) = ContactItem.HomeAddressCity
+                                contactRows(i3, 6) = ContactItem.HomeAddressCity
                                 lastfieldname = "homeaddresscity"
-                                ouconta(i3, 7) = ContactItem.HomeAddressPostalCode
+                                contactRows(i3, 7) = ContactItem.HomeAddressPostalCode
                                 lastfieldname = "homeaddresspostalcode"
-                                ouconta(i3, 8) = ContactItem.HomeAddressPostOfficeBox
+                                contactRows(i3, 8) = ContactItem.HomeAddressPostOfficeBox
                                 lastfieldname = "homeaddresspostofficebox"
-                                ouconta(i3, 9) = ContactItem.HomeAddressState
+                                contactRows(i3, 9) = ContactItem.HomeAddressState
                                 lastfieldname = "homeaddressstate"
-                                ouconta(i3, 10) = ContactItem.HomeAddressCountry
+                                contactRows(i3, 10) = ContactItem.HomeAddressCountry
                                 lastfieldname = "homeaddresscountry"
-                                ouconta(i3, 11) = ContactItem.BusinessAddress
+                                contactRows(i3, 11) = ContactItem.BusinessAddress
                                 lastfieldname = "BusinessAddress"
-                                ouconta(i3, 12) = ContactItem.BusinessAddressStreet
+                                contactRows(i3, 12) = ContactItem.BusinessAddressStreet
                                 lastfieldname = "BusinessAddressst"
-                                ouconta(i3, 13) = ContactItem.BusinessAddressCity
+                                contactRows(i3, 13) = ContactItem.BusinessAddressCity
                                 lastfieldname = "BusinessaddressCity"
-                                ouconta(i3, 14) = ContactItem.BusinessAddressPostalCode
+                                contactRows(i3, 14) = ContactItem.BusinessAddressPostalCode
                                 lastfieldname = "businessAddressPostalCode"
-                                ouconta(i3, 15) = ContactItem.BusinessAddressPostOfficeBox
+                                contactRows(i3, 15) = ContactItem.BusinessAddressPostOfficeBox
                                 lastfieldname = "BusinessAddressPostofficebox"
-                                ouconta(i3, 16) = ContactItem.BusinessAddressState
+                                contactRows(i3, 16) = ContactItem.BusinessAddressState
                                 lastfieldname = "Businessaddressstate"
-                                ouconta(i3, 17) = ContactItem.BusinessAddressCountry
+                                contactRows(i3, 17) = ContactItem.BusinessAddressCountry
                                 lastfieldname = "businessaddresscountry"
-                                ouconta(i3, 18) = ContactItem.MobileTelephoneNumber
+                                contactRows(i3, 18) = ContactItem.MobileTelephoneNumber
                                 lastfieldname = "mobiletelephonenumber"
-                                ouconta(i3, 19) = ContactItem.HomeTelephoneNumber
+                                contactRows(i3, 19) = ContactItem.HomeTelephoneNumber
                                 lastfieldname = "hometelephonenumber"
-                                ouconta(i3, 20) = ContactItem.Home2TelephoneNumber
+                                contactRows(i3, 20) = ContactItem.Home2TelephoneNumber
                                 lastfieldname = "home2telephonenumber"
-                                ouconta(i3, 21) = ContactItem.BusinessTelephoneNumber
+                                contactRows(i3, 21) = ContactItem.BusinessTelephoneNumber
                                 lastfieldname = "businesstelephonenumber"
-                                ouconta(i3, 22) = ContactItem.Business2TelephoneNumber
+                                contactRows(i3, 22) = ContactItem.Business2TelephoneNumber
                                 lastfieldname = "Business2Telephonenumber"
-                                ouconta(i3, 23) = ContactItem.BusinessFaxNumber
+                                contactRows(i3, 23) = ContactItem.BusinessFaxNumber
                                 lastfieldname = "BusinessFaxNumber"
-                                ouconta(i3, 24) = ContactItem.HomeFaxNumber
+                                contactRows(i3, 24) = ContactItem.HomeFaxNumber
                                 lastfieldname = "homefaxnumber"
                                 ' In VB, comparing Nothing with "" gives equality, so a missing
                                 ' web page is stored as "" and not as Nothing.
                                 If ContactItem.WebPage <> "" Then
                                     lastfieldname = "webpage1 start"
-                                    ouconta(i3, 25) = ContactItem.WebPage
+                                    contactRows(i3, 25) = ContactItem.WebPage
                                     lastfieldname = "webpage1"
                                 Else
                                     lastfieldname = "webpage2 start"
-                                    ouconta(i3, 25) = ""
+                                    contactRows(i3, 25) = ""
                                     lastfieldname = "webpage2"
                                 End If
-                                ouconta(i3, 26) = ContactItem.Title
+                                contactRows(i3, 26) = ContactItem.Title
                                 lastfieldname = "title"
-                                ouconta(i3, 30) = ContactItem.Suffix
+                                contactRows(i3, 30) = ContactItem.Suffix
                                 lastfieldname = "suffix"
-                                ouconta(i3, 31) = ContactItem.JobTitle
+                                contactRows(i3, 31) = ContactItem.JobTitle
                                 lastfieldname = "jobtitle"
-                                ouconta(i3, 32) = ContactItem.CompanyName
+                                contactRows(i3, 32) = ContactItem.CompanyName
                                 lastfieldname = "companyname"
-                                ouconta(i3, 33) = ContactItem.Body
+                                contactRows(i3, 33) = ContactItem.Body
                                 lastfieldname = "body"
-                                ouconta(i3, 34) = ContactItem.Categories
+                                contactRows(i3, 34) = ContactItem.Categories
                                 lastfieldname = "categories"
-                                ouconta(i3, 36) = ContactItem.FileAs
+                                contactRows(i3, 36) = ContactItem.FileAs
                                 lastfieldname = "fileas"
                                 ' cnt is updated only after every field of a contact has been
                                 ' read. It holds the highest row index reached so far, and that
@@ -224,8 +225,8 @@ Partial Public Class Form1
             ' Item 0 of ComboBox2 is skipped. Only items 1 onward are read as folder ID pairs.
             For p = 1 To ComboBox2.Items.Count - 1
                 ' Each item must be "entryID,storeID", the same as in the single-folder path.
-                ary = ComboBox2.Items(p).ToString.Split(",")
-                MyFolder = myNameSpace.GetFolderFromID(ary(0), ary(1))
+                folderIds = ComboBox2.Items(p).ToString.Split(",")
+                MyFolder = myNameSpace.GetFolderFromID(folderIds(0), folderIds(1))
                 ' ContKtr restarts for each folder, so the progress label shows the position
                 ' within the current folder and not the overall total.
                 For ContKtr = 1 To MyFolder.Items.Count
@@ -244,93 +245,93 @@ Partial Public Class Form1
                                     ' column layout stays the same.
                                     i3 = i3 + 1
                                     lastfieldname = "start"
-                                    ouconta(i3, 0) = ContactItem.FullName
+                                    contactRows(i3, 0) = ContactItem.FullName
                                     lastfieldname = "fullname"
-                                    ouconta(i3, 27) = ContactItem.FirstName
+                                    contactRows(i3, 27) = ContactItem.FirstName
                                     lastfieldname = "firstname"
-                                    ouconta(i3, 28) = ContactItem.MiddleName
+                                    contactRows(i3, 28) = ContactItem.MiddleName
                                     lastfieldname = "MiddleName"
-                                    ouconta(i3, 29) = ContactItem.LastName
+                                    contactRows(i3, 29) = ContactItem.LastName
                                     lastfieldname = "LastName"
-                                    ecn7(i3) = ContactItem.EntryID
+                                    outlookEntryIds(i3) = ContactItem.EntryID
                                     lastfieldname = "contact fd7"
-                                    nme6a(i3) = ContactItem.FirstName
+                                    outlookFirstNames(i3) = ContactItem.FirstName
                                     lastfieldname = "nm Firstname"
-                                    nme6b(i3) = ContactItem.MiddleName
+                                    outlookMiddleNames(i3) = ContactItem.MiddleName
                                     lastfieldname = "nm middlename"
-                                    nme6c(i3) = ContactItem.LastName
+                                    outlookLastNames(i3) = ContactItem.LastName
                                     lastfieldname = "nm lastname"
 
-                                    ouconta(i3, 1) = ContactItem.Email1Address
+                                    contactRows(i3, 1) = ContactItem.Email1Address
                                     lastfieldname = "email1address"
-                                    ouconta(i3, 2) = ContactItem.Email2Address
+                                    contactRows(i3, 2) = ContactItem.Email2Address
                                     lastfieldname = "email2address"
-                                    ouconta(i3, 3) = ContactItem.Email3Address
+                                    contactRows(i3, 3) = ContactItem.Email3Address
                                     lastfieldname = "email3address"
-                                    ouconta(i3, 4) = ContactItem.HomeAddress
+                                    contactRows(i3, 4) = ContactItem.HomeAddress
                                     lastfieldname = "homeaddress"
-                                    ouconta(i3, 5) = ContactItem.HomeAddressStreet
+                                    contactRows(i3, 5) = ContactItem.HomeAddressStreet
                                     lastfieldname = "homeaddressst"
-                                    ouconta(i3, 6) = ContactItem.HomeAddressCity
+                                    contactRows(i3, 6) = ContactItem.HomeAddressCity
                                     lastfieldname = "homeaddresscity"
-                                    ouconta(i3, 7) = ContactItem.HomeAddressPostalCode
+                                    contactRows(i3, 7) = ContactItem.HomeAddressPostalCode
                                     lastfieldname = "homeaddresspostalcode"
-                                    ouconta(i3, 8) = ContactItem.HomeAddressPostOfficeBox
+                                    contactRows(i3, 8) = ContactItem.HomeAddressPostOfficeBox
                                     lastfieldname = "homeaddresspostofficebox"
-                                    ouconta(i3, 9) = ContactItem.HomeAddressState
+                                    contactRows(i3, 9) = ContactItem.HomeAddressState
                                     lastfieldname = "homeaddressstate"
-                                    ouconta(i3, 10) = ContactItem.HomeAddressCountry
+                                    contactRows(i3, 10) = ContactItem.HomeAddressCountry
                                     lastfieldname = "homeaddresscountry"
-                                    ouconta(i3, 11) = ContactItem.BusinessAddress
+                                    contactRows(i3, 11) = ContactItem.BusinessAddress
                                     lastfieldname = "BusinessAddress"
-                                    ouconta(i3, 12) = ContactItem.BusinessAddressStreet
+                                    contactRows(i3, 12) = ContactItem.BusinessAddressStreet
                                     lastfieldname = "BusinessAddressst"
-                                    ouconta(i3, 13) = ContactItem.BusinessAddressCity
+                                    contactRows(i3, 13) = ContactItem.BusinessAddressCity
                                     lastfieldname = "BusinessaddressCity"
-                                    ouconta(i3, 14) = ContactItem.BusinessAddressPostalCode
+                                    contactRows(i3, 14) = ContactItem.BusinessAddressPostalCode
                                     lastfieldname = "businessAddressPostalCode"
-                                    ouconta(i3, 15) = ContactItem.BusinessAddressPostOfficeBox
+                                    contactRows(i3, 15) = ContactItem.BusinessAddressPostOfficeBox
                                     lastfieldname = "BusinessAddressPostofficebox"
-                                    ouconta(i3, 16) = ContactItem.BusinessAddressState
+                                    contactRows(i3, 16) = ContactItem.BusinessAddressState
                                     lastfieldname = "Businessaddressstate"
-                                    ouconta(i3, 17) = ContactItem.BusinessAddressCountry
+                                    contactRows(i3, 17) = ContactItem.BusinessAddressCountry
                                     lastfieldname = "businessaddresscountry"
-                                    ouconta(i3, 18) = ContactItem.MobileTelephoneNumber
+                                    contactRows(i3, 18) = ContactItem.MobileTelephoneNumber
                                     lastfieldname = "mobiletelephonenumber"
-                                    ouconta(i3, 19) = ContactItem.HomeTelephoneNumber
+                                    contactRows(i3, 19) = ContactItem.HomeTelephoneNumber
                                     lastfieldname = "hometelephonenumber"
-                                    ouconta(i3, 20) = ContactItem.Home2TelephoneNumber
+                                    contactRows(i3, 20) = ContactItem.Home2TelephoneNumber
                                     lastfieldname = "home2telephonenumber"
-                                    ouconta(i3, 21) = ContactItem.BusinessTelephoneNumber
+                                    contactRows(i3, 21) = ContactItem.BusinessTelephoneNumber
                                     lastfieldname = "businesstelephonenumber"
-                                    ouconta(i3, 22) = ContactItem.Business2TelephoneNumber
+                                    contactRows(i3, 22) = ContactItem.Business2TelephoneNumber
                                     lastfieldname = "Business2Telephonenumber"
-                                    ouconta(i3, 23) = ContactItem.BusinessFaxNumber
+                                    contactRows(i3, 23) = ContactItem.BusinessFaxNumber
                                     lastfieldname = "BusinessFaxNumber"
-                                    ouconta(i3, 24) = ContactItem.HomeFaxNumber
+                                    contactRows(i3, 24) = ContactItem.HomeFaxNumber
                                     lastfieldname = "homefaxnumber"
                                     If ContactItem.WebPage <> "" Then
                                         lastfieldname = "webpage1 start"
-                                        ouconta(i3, 25) = ContactItem.WebPage
+                                        contactRows(i3, 25) = ContactItem.WebPage
                                         lastfieldname = "webpage1"
                                     Else
                                         lastfieldname = "webpage2 start"
-                                        ouconta(i3, 25) = ""
+                                        contactRows(i3, 25) = ""
                                         lastfieldname = "webpage2"
                                     End If
-                                    ouconta(i3, 26) = ContactItem.Title
+                                    contactRows(i3, 26) = ContactItem.Title
                                     lastfieldname = "title"
-                                    ouconta(i3, 30) = ContactItem.Suffix
+                                    contactRows(i3, 30) = ContactItem.Suffix
                                     lastfieldname = "suffix"
-                                    ouconta(i3, 31) = ContactItem.JobTitle
+                                    contactRows(i3, 31) = ContactItem.JobTitle
                                     lastfieldname = "jobtitle"
-                                    ouconta(i3, 32) = ContactItem.CompanyName
+                                    contactRows(i3, 32) = ContactItem.CompanyName
                                     lastfieldname = "companyname"
-                                    ouconta(i3, 33) = ContactItem.Body
+                                    contactRows(i3, 33) = ContactItem.Body
                                     lastfieldname = "body"
-                                    ouconta(i3, 34) = ContactItem.Categories
+                                    contactRows(i3, 34) = ContactItem.Categories
                                     lastfieldname = "categories"
-                                    ouconta(i3, 36) = ContactItem.FileAs
+                                    contactRows(i3, 36) = ContactItem.FileAs
                                     lastfieldname = "fileas"
                                     ' As in the single-folder path, cnt moves only after a contact
                                     ' is read completely.

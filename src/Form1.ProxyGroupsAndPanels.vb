@@ -277,10 +277,10 @@ Partial Public Class Form1
     ''' Alternates between two tray icons on even and odd ticks, which makes the icon blink.
     ''' </summary>
     Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer2.Tick
-        isda = isda + 1
+        blinkTicks = blinkTicks + 1
         Dim res As New ResourceManager("WindowsApplication1.res", GetType(Form1).Assembly)
         Dim shown As Icon = NotifyIcon1.Icon
-        If (isda Mod 2) = 0 Then
+        If (blinkTicks Mod 2) = 0 Then
             NotifyIcon1.Icon = DirectCast(res.GetObject("Copy_of_Synchronizef_hcopy"), Icon)
         Else
             NotifyIcon1.Icon = DirectCast(res.GetObject("Synchronizef_hcopy2"), Icon)
@@ -299,14 +299,14 @@ Partial Public Class Form1
         Try
             ' VB compares Nothing = "" as equal, so a null RefreshToken also passes the last test.
             ' Or evaluates all three tests, and each one is safe on Nothing.
-            If O2PAram.AccessToken Is Nothing Or O2PAram.RefreshToken Is Nothing Or O2PAram.RefreshToken = "" Then
+            If oauthParameters.AccessToken Is Nothing Or oauthParameters.RefreshToken Is Nothing Or oauthParameters.RefreshToken = "" Then
                 signin()
             End If
 
             ' The request is built only once and reused. SetProxy has to follow its creation
             ' because it writes to cr.Proxy.
             If cr Is Nothing Then
-                Rs = New RequestSettings("Gmail Sync", O2PAram)
+                Rs = New RequestSettings("Gmail Sync", oauthParameters)
                 cr = New ContactsRequest(Rs)
                 SetProxy()
                 ' With AutoPaging on, the feed follows further pages, so Entries covers every
@@ -316,23 +316,23 @@ Partial Public Class Form1
 
             End If
 
-            f27 = cr.GetGroups()
+            groupFeed = cr.GetGroups()
 
             Dim i As Integer = 0
             ComboBox4.Items.Clear()
             ' Item 0 is a blank choice, so a group's combo index is its array index plus one.
             ComboBox4.Items.Add("")
-            For Each g As Group In f27.Entries
-                ' Grpta, Grptref and grptid are parallel arrays filled at the same index. GrptCnt
-                ' ends as the number of groups read, e.g. 3 groups give indices 0 to 2 and GrptCnt
-                ' = 3.
-                Grpta(i) = g.Title.TrimStart.TrimEnd
-                ComboBox4.Items.Add(Grpta(i))
+            For Each g As Group In groupFeed.Entries
+                ' groupTitles, groupSelfUris and groupIds are parallel arrays filled at the same
+                ' index. groupCount ends as the number of groups read, e.g. 3 groups give indices 0
+                ' to 2 and groupCount = 3.
+                groupTitles(i) = g.Title.TrimStart.TrimEnd
+                ComboBox4.Items.Add(groupTitles(i))
                 ComboBox4.Update()
-                Grptref(i) = DirectCast(g.GroupEntry, Google.GData.Client.AtomEntry).SelfUri.ToString
-                grptid(i) = g.Id
+                groupSelfUris(i) = DirectCast(g.GroupEntry, Google.GData.Client.AtomEntry).SelfUri.ToString
+                groupIds(i) = g.Id
                 i = i + 1
-                GrptCnt = i
+                groupCount = i
 
             Next
         Catch ex As Google.GData.Client.InvalidCredentialsException
@@ -360,9 +360,9 @@ Partial Public Class Form1
         Dim res As String = ""
         Dim cnt As Integer = -1
 
-        cnt = Array.IndexOf(Grptref, href)
+        cnt = Array.IndexOf(groupSelfUris, href)
         If cnt > -1 Then
-            res = Grpta(cnt)
+            res = groupTitles(cnt)
 
         End If
         Return res
@@ -374,10 +374,10 @@ Partial Public Class Form1
         Label4.Text = "Fetching Outlook Categories"
         Label4.Update()
         GetOutlookCategories()
-        If ouc IsNot Nothing Then
+        If savedCategory IsNot Nothing Then
             ' Index 0 is the blank entry, so only a real, present category changes the selection.
-            If ComboBox3.Items.IndexOf(ouc) > 0 Then
-                ComboBox3.SelectedIndex = ComboBox3.Items.IndexOf(ouc)
+            If ComboBox3.Items.IndexOf(savedCategory) > 0 Then
+                ComboBox3.SelectedIndex = ComboBox3.Items.IndexOf(savedCategory)
             End If
 
         End If
@@ -444,9 +444,9 @@ Partial Public Class Form1
         Label4.Text = "Fetching Google Groups"
         Label4.Update()
         GetGroups()
-        If GoG IsNot Nothing Then
-            If ComboBox4.Items.IndexOf(GoG) > 0 Then
-                ComboBox4.SelectedIndex = ComboBox4.Items.IndexOf(GoG)
+        If savedGroup IsNot Nothing Then
+            If ComboBox4.Items.IndexOf(savedGroup) > 0 Then
+                ComboBox4.SelectedIndex = ComboBox4.Items.IndexOf(savedGroup)
             End If
 
         End If
@@ -477,9 +477,9 @@ Partial Public Class Form1
             Label4.Text = "Fetching outlook Categories"
             Refresh2()
             GetOutlookCategories()
-            If ouc IsNot Nothing Then
-                If ComboBox3.Items.IndexOf(ouc) > 0 Then
-                    ComboBox3.SelectedIndex = ComboBox3.Items.IndexOf(ouc)
+            If savedCategory IsNot Nothing Then
+                If ComboBox3.Items.IndexOf(savedCategory) > 0 Then
+                    ComboBox3.SelectedIndex = ComboBox3.Items.IndexOf(savedCategory)
                 End If
 
             End If
@@ -491,11 +491,11 @@ Partial Public Class Form1
             Refresh2()
             GetGroups()
 
-            If GoG IsNot Nothing Then
+            If savedGroup IsNot Nothing Then
                 ' A value greater than 0 skips the blank item 0 and the -1 returned for a missing
                 ' group.
-                If ComboBox4.Items.IndexOf(GoG) > 0 Then
-                    ComboBox4.SelectedIndex = ComboBox4.Items.IndexOf(GoG)
+                If ComboBox4.Items.IndexOf(savedGroup) > 0 Then
+                    ComboBox4.SelectedIndex = ComboBox4.Items.IndexOf(savedGroup)
 
                 End If
             End If

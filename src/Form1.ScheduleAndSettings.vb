@@ -26,12 +26,12 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
 
-    Dim cliid As String
-    Dim cliscrt As String
-    Dim Fg_Sync As Integer
-    Dim GoG As String
-    Dim ouc As String
-    Dim typ As String
+    Dim savedClientId As String
+    Dim savedClientSecret As String
+    Dim scheduledSync As Integer
+    Dim savedGroup As String
+    Dim savedCategory As String
+    Dim savedSyncType As String
 
     Friend WithEvents RadioButton2 As System.Windows.Forms.RadioButton
     Friend WithEvents Label11 As System.Windows.Forms.Label
@@ -44,10 +44,11 @@ Partial Public Class Form1
     Friend WithEvents TextBox13 As System.Windows.Forms.TextBox
 
     ''' <summary>
-    ''' Looks up a loaded Outlook contact by name. nme6a, nme6b and nme6c hold first, middle and
-    ''' last names, and ecn7 holds the EntryID for the same index, so all four arrays must stay the
-    ''' same length and order. A name part passed as Nothing only matches an entry whose part is
-    ''' also Nothing. Returns Nothing when no entry matches.
+    ''' Looks up a loaded Outlook contact by name. outlookFirstNames, outlookMiddleNames and
+    ''' outlookLastNames hold first, middle and last names, and outlookEntryIds holds the EntryID
+    ''' for the same index, so all four arrays must stay the same length and order. A name part
+    ''' passed as Nothing only matches an entry whose part is also Nothing. Returns Nothing when no
+    ''' entry matches.
     ''' </summary>
     Public Function CheckCn(ByVal first As String, ByVal middle As String, ByVal last As String, ByVal ns As Outlook.NameSpace) As Outlook.ContactItem
 
@@ -75,14 +76,14 @@ Partial Public Class Form1
             If rec1 = True Then
                 ' The first name is the search key whenever it is given. Middle and last are then
                 ' checked on the entry found.
-                rnk = Array.IndexOf(nme6a, first, srnk)
+                rnk = Array.IndexOf(outlookFirstNames, first, srnk)
                 If rnk > -1 Then
                     If rec2 = True Then
-                        If nme6b(rnk) = middle Then
+                        If outlookMiddleNames(rnk) = middle Then
                             If rec3 = True Then
-                                If nme6c(rnk) = last Then
+                                If outlookLastNames(rnk) = last Then
                                     ev = True
-                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
                                     Exit While
                                 Else
                                     srnk = rnk + 1
@@ -91,9 +92,9 @@ Partial Public Class Form1
                             Else
                                 ' No last name was given, so the candidate must have no last name
                                 ' either.
-                                If nme6c(rnk) Is Nothing Then
+                                If outlookLastNames(rnk) Is Nothing Then
                                     ev = True
-                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
                                     Exit While
                                 Else
                                     srnk = rnk + 1
@@ -106,20 +107,20 @@ Partial Public Class Form1
                         End If
                     Else
                         ' No middle name was given, so only entries without one can match.
-                        If nme6b(rnk) Is Nothing Then
+                        If outlookMiddleNames(rnk) Is Nothing Then
                             If rec3 = True Then
-                                If nme6c(rnk) = last Then
+                                If outlookLastNames(rnk) = last Then
                                     ev = True
-                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
                                     Exit While
                                 Else
                                     srnk = rnk + 1
                                     Continue While
                                 End If
                             Else
-                                If nme6c(rnk) Is Nothing Then
+                                If outlookLastNames(rnk) Is Nothing Then
                                     ev = True
-                                    res = ns.GetItemFromID(ecn7(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
                                     Exit While
                                 Else
                                     srnk = rnk + 1
@@ -141,22 +142,22 @@ Partial Public Class Form1
             ElseIf rec2 = True Then
                 ' The middle name is the key only when there is no first name, and the candidate
                 ' must also lack a first name.
-                rnk = Array.IndexOf(nme6b, middle, srnk)
+                rnk = Array.IndexOf(outlookMiddleNames, middle, srnk)
                 If rnk > -1 Then
-                    If nme6a(rnk) Is Nothing Then
+                    If outlookFirstNames(rnk) Is Nothing Then
                         If rec3 = True Then
-                            If nme6c(rnk) = last Then
+                            If outlookLastNames(rnk) = last Then
                                 ev = True
-                                res = ns.GetItemFromID(ecn7(rnk))
+                                res = ns.GetItemFromID(outlookEntryIds(rnk))
                                 Exit While
                             Else
                                 srnk = rnk + 1
                                 Continue While
                             End If
                         Else
-                            If nme6c(rnk) Is Nothing Then
+                            If outlookLastNames(rnk) Is Nothing Then
                                 ev = True
-                                res = ns.GetItemFromID(ecn7(rnk))
+                                res = ns.GetItemFromID(outlookEntryIds(rnk))
                                 Exit While
                             Else
                                 srnk = rnk + 1
@@ -177,13 +178,13 @@ Partial Public Class Form1
                 ' This branch runs only when first and middle are both Nothing. If last is Nothing
                 ' too, IndexOf finds the first entry with no last name, rec3 is False, and the
                 ' loop exits with res still Nothing.
-                rnk = Array.IndexOf(nme6c, last, srnk)
+                rnk = Array.IndexOf(outlookLastNames, last, srnk)
                 If rnk > -1 Then
-                    If (nme6a(rnk) Is Nothing) And (nme6b(rnk) Is Nothing) Then
+                    If (outlookFirstNames(rnk) Is Nothing) And (outlookMiddleNames(rnk) Is Nothing) Then
                         If rec3 = True Then
-                            If nme6c(rnk) = last Then
+                            If outlookLastNames(rnk) = last Then
                                 ev = True
-                                res = ns.GetItemFromID(ecn7(rnk))
+                                res = ns.GetItemFromID(outlookEntryIds(rnk))
                             Else
                                 srnk = rnk + 1
                                 Continue While
@@ -452,20 +453,20 @@ Partial Public Class Form1
                 ' on/off flag and binksyncs holds the interval text.
                 Sync_Interval = xmlnodinflst(0).ChildNodes(0).InnerText
                 binksyncs = xmlnodinflst(0).ChildNodes(1).InnerText
-                typ = xmlnodinflst(0).ChildNodes(2).InnerText
-                FoldO = xmlnodinflst(0).ChildNodes(3).InnerText
-                Foldi = xmlnodinflst(0).ChildNodes(4).InnerText
+                savedSyncType = xmlnodinflst(0).ChildNodes(2).InnerText
+                savedFolder = xmlnodinflst(0).ChildNodes(3).InnerText
+                savedFolderId = xmlnodinflst(0).ChildNodes(4).InnerText
 
                 ' Children 11 and 12 are OutlookFolder2 and OutlookFolderid2.
-                FoldO2 = xmlnodinflst(0).ChildNodes(11).InnerText
-                Foldi2 = xmlnodinflst(0).ChildNodes(12).InnerText
+                savedFolder2 = xmlnodinflst(0).ChildNodes(11).InnerText
+                savedFolderId2 = xmlnodinflst(0).ChildNodes(12).InnerText
 
                 Dim ts1 As String
                 ts1 = ""
 
-                If typ = "ContactsToGmail" Then
+                If savedSyncType = "ContactsToGmail" Then
                     RadioButton1.Checked = True
-                ElseIf typ = "GmailToContacts" Then
+                ElseIf savedSyncType = "GmailToContacts" Then
                     RadioButton2.Checked = True
 
                 End If
@@ -474,18 +475,18 @@ Partial Public Class Form1
                 ' as off.
                 If Sync_Interval = "True" Then
                     CheckBox1.Checked = True
-                    If typ = "ContactsToGmail" Then
+                    If savedSyncType = "ContactsToGmail" Then
 
                         ts1 = "Synchronize Outlook Contacts to Gmail" & vbCr
                         RadioButton1.Checked = True
-                    ElseIf typ = "GmailToContacts" Then
+                    ElseIf savedSyncType = "GmailToContacts" Then
 
                         ts1 = "Synchronize Gmail Contacts to Outlook" & vbCr
 
                         RadioButton2.Checked = True
 
                     End If
-                    ts1 = ts1 & FoldO
+                    ts1 = ts1 & savedFolder
                     Label12.Text = ts1
                 Else
                     CheckBox1.Checked = False
@@ -564,10 +565,10 @@ Partial Public Class Form1
                 Next
 
                 ' Child 17 is ClientSecret and child 18 is Clientid, matching the save order.
-                cliscrt = xmlnodinflst(0).ChildNodes(17).InnerText
-                cliid = xmlnodinflst(0).ChildNodes(18).InnerText
-                TextBox13.Text = cliid
-                TextBox14.Text = cliscrt
+                savedClientSecret = xmlnodinflst(0).ChildNodes(17).InnerText
+                savedClientId = xmlnodinflst(0).ChildNodes(18).InnerText
+                TextBox13.Text = savedClientId
+                TextBox14.Text = savedClientSecret
 
 
                 doxas = xmlnodinflst(0).ChildNodes(6).InnerText
@@ -575,8 +576,8 @@ Partial Public Class Form1
                 ' filas is reused here for child 8 (Filas), after its earlier use for child 5.
                 filas = xmlnodinflst(0).ChildNodes(8).InnerText
 
-                GoG = xmlnodinflst(0).ChildNodes(9).InnerText
-                ouc = xmlnodinflst(0).ChildNodes(10).InnerText
+                savedGroup = xmlnodinflst(0).ChildNodes(9).InnerText
+                savedCategory = xmlnodinflst(0).ChildNodes(10).InnerText
 
 
                 If doxas = "True" Then
@@ -606,15 +607,15 @@ Partial Public Class Form1
 
 
             End If
-            ' FoldO and Foldi are set only after a file has loaded. IndexOf returns -1 for a name
-            ' no longer in the list, and that clears the selection.
-            If FoldO Is Nothing = False And Foldi Is Nothing = False Then
+            ' savedFolder and savedFolderId are set only after a file has loaded. IndexOf returns -1
+            ' for a name no longer in the list, and that clears the selection.
+            If savedFolder Is Nothing = False And savedFolderId Is Nothing = False Then
 
-                ComboBox1.SelectedIndex = ComboBox1.Items.IndexOf(FoldO)
+                ComboBox1.SelectedIndex = ComboBox1.Items.IndexOf(savedFolder)
             End If
-            If FoldO2 Is Nothing = False And Foldi2 Is Nothing = False Then
+            If savedFolder2 Is Nothing = False And savedFolderId2 Is Nothing = False Then
 
-                ComboBox5.SelectedIndex = ComboBox5.Items.IndexOf(FoldO2)
+                ComboBox5.SelectedIndex = ComboBox5.Items.IndexOf(savedFolder2)
             End If
 
         Catch ex As NullReferenceException
@@ -657,9 +658,9 @@ Partial Public Class Form1
         Else
             Label11.Text = "Scheduled Synchronizing ..."
 
-            If typ = "ContactsToGmail" Then
+            If savedSyncType = "ContactsToGmail" Then
                 RadioButton1.Checked = True
-            ElseIf typ = "GmailToContacts" Then
+            ElseIf savedSyncType = "GmailToContacts" Then
                 RadioButton2.Checked = True
 
             End If
@@ -670,7 +671,7 @@ Partial Public Class Form1
             End If
 
             For i = 0 To ComboBox1.Items.Count - 1
-                If ComboBox1.Items(i).ToString = FoldO Then
+                If ComboBox1.Items(i).ToString = savedFolder Then
                     ComboBox1.SelectedIndex = i
 
                 End If
@@ -682,7 +683,7 @@ Partial Public Class Form1
                 ComboBox1.SelectedIndex = 0
             End If
 
-            Fg_Sync = 1
+            scheduledSync = 1
 
             ' The run stops without syncing when group or category filtering is on but nothing is
             ' chosen.
@@ -717,7 +718,7 @@ Partial Public Class Form1
             Sync()
 
             LoadSchedinfo()
-            Fg_Sync = 0
+            scheduledSync = 0
 
         End If
 

@@ -4,29 +4,29 @@ Imports Google.GData.Client
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Public url111 As String
+    Public authorizationUrl As String
     Public logout As Integer
-    Dim GrptCnt As Integer
-    Dim f27 As Feed(Of Group)
-    Dim isda As Integer
-    ' The profile (runtes) whose Google account signed in last.
+    Dim groupCount As Integer
+    Dim groupFeed As Feed(Of Group)
+    Dim blinkTicks As Integer
+    ' The profile (currentProfile) whose Google account signed in last.
     Dim signedin As Integer
 
     ''' <summary>
-    ''' Signs the profile in runtes in to Google: the sign-in window opens the authorization URL
-    ''' and hides itself with the code once the page shows "Success code"; closing it leaves the
-    ''' program signed out. The code is exchanged for the tokens in O2PAram.
+    ''' Signs the profile in currentProfile in to Google: the sign-in window opens the authorization
+    ''' URL and hides itself with the code once the page shows "Success code"; closing it leaves the
+    ''' program signed out. The code is exchanged for the tokens in oauthParameters.
     ''' </summary>
     Public Sub signin()
-        O2PAram.AccessToken = Nothing
-        O2PAram.RefreshToken = Nothing
-        O2PAram.ClientId = TextBox13.Text
-        O2PAram.ClientSecret = TextBox14.Text
-        O2PAram.RedirectUri = "urn:ietf:wg:oauth:2.0:oob"
-        O2PAram.Scope = "https://www.google.com/m8/feeds/"
-        url111 = OAuthUtil.CreateOAuth2AuthorizationUrl(O2PAram)
+        oauthParameters.AccessToken = Nothing
+        oauthParameters.RefreshToken = Nothing
+        oauthParameters.ClientId = TextBox13.Text
+        oauthParameters.ClientSecret = TextBox14.Text
+        oauthParameters.RedirectUri = "urn:ietf:wg:oauth:2.0:oob"
+        oauthParameters.Scope = "https://www.google.com/m8/feeds/"
+        authorizationUrl = OAuthUtil.CreateOAuth2AuthorizationUrl(oauthParameters)
         cr = Nothing
-        If signedin <> runtes Then
+        If signedin <> currentProfile Then
             logout = 1
         End If
 
@@ -35,9 +35,9 @@ Partial Public Class Form1
         login.psc = 1
         login.Timer1.Enabled = True
         login.Show()
-        login.WebBrowser1.Navigate(url111)
+        login.WebBrowser1.Navigate(authorizationUrl)
         ' Button34 may bring the token in while the window waits.
-        While login.gcode = "" And O2PAram.AccessToken = "" And Not login.IsDisposed AndAlso login.Visible
+        While login.gcode = "" And oauthParameters.AccessToken = "" And Not login.IsDisposed AndAlso login.Visible
             Application.DoEvents()
             Threading.Thread.Sleep(20)
         End While
@@ -54,18 +54,18 @@ Partial Public Class Form1
     End Sub
 
     Sub GetToken(ByVal code As String)
-        O2PAram.AccessCode = code
-        OAuthUtil.GetAccessToken(O2PAram)
-        signedin = runtes
+        oauthParameters.AccessCode = code
+        OAuthUtil.GetAccessToken(oauthParameters)
+        signedin = currentProfile
         cr = Nothing
     End Sub
 
     Private Sub Button33_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button33.Click
         usr = usr1
         pwd = pwd1
-        runtes = 1
+        currentProfile = 1
         signin()
-        If O2PAram.AccessToken = "" Then
+        If oauthParameters.AccessToken = "" Then
             Label22.Text = "Not signed in."
         Else
             Label22.Text = "Signed in to Google."
@@ -74,13 +74,13 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' The manual route: the code that the default browser showed for url111 is pasted into
-    ''' TextBox9.
+    ''' The manual route: the code that the default browser showed for authorizationUrl is pasted
+    ''' into TextBox9.
     ''' </summary>
     Private Sub Button34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button34.Click
         ' Before any sync has chosen a profile, the code signs profile 1 in.
-        If runtes = 0 Then
-            runtes = 1
+        If currentProfile = 0 Then
+            currentProfile = 1
         End If
         Try
             GetToken(TextBox9.Text.Trim)
@@ -91,31 +91,32 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Synchronizes the chosen Outlook folder with the Google account of profile runtes in the
-    ''' direction that RadioButton1 (Outlook is master) or RadioButton2 (Gmail is master) sets.
-    ''' The index of the other side is read first; each source row then goes to the writer that
-    ''' fits it. New Gmail contacts that the writers queued in Rfd are sent as batch inserts.
+    ''' Synchronizes the chosen Outlook folder with the Google account of profile currentProfile in
+    ''' the direction that RadioButton1 (Outlook is master) or RadioButton2 (Gmail is master) sets.
+    ''' The index of the other side is read first; each source row then goes to the writer that fits
+    ''' it. New Gmail contacts that the writers queued in newGmailContacts are sent as batch
+    ''' inserts.
     ''' </summary>
     Public Sub Sync()
         Button6.Enabled = False
         startAnimation()
         CNT_OK = 0
         cnt_run = 0
-        gcf = False
-        If Fg_Sync = 1 Then
-            Rlt = ""
-            runtes = 1
+        gmailFetchFailed = False
+        If scheduledSync = 1 Then
+            syncResult = ""
+            currentProfile = 1
             usr = usr1
             pwd = pwd1
-            Rfd.Clear()
+            newGmailContacts.Clear()
         End If
         Try
             Dim msg As String = SyncRows()
             If msg Is Nothing Then
                 msg = CNT_OK & " contacts synchronized. "
             End If
-            Rlt = Rlt & msg
-            Label4.Text = Rlt
+            syncResult = syncResult & msg
+            Label4.Text = syncResult
         Finally
             Refresh2()
             StopAnimation()
@@ -133,10 +134,10 @@ Partial Public Class Form1
         If ComboBox1.SelectedIndex < 0 Then
             Return "Select an Outlook folder to sync. "
         End If
-        If O2PAram.AccessToken = "" Or signedin <> runtes Then
+        If oauthParameters.AccessToken = "" Or signedin <> currentProfile Then
             signin()
         End If
-        If O2PAram.AccessToken = "" Then
+        If oauthParameters.AccessToken = "" Then
             Return "Not signed in to Google. "
         End If
         Dim grp As String = ComboBox4.Text
@@ -156,9 +157,9 @@ Partial Public Class Form1
                     GetAllGmailContacts1()
                 End If
             Catch ex As System.NullReferenceException
-                gcf = True
+                gmailFetchFailed = True
             End Try
-            If gcf Or f Is Nothing Then
+            If gmailFetchFailed Or f Is Nothing Then
                 Return "Cant fetch Gmail contacts. Check Firewall and Proxy settings. "
             End If
             ClearArray()
@@ -178,7 +179,7 @@ Partial Public Class Form1
             Else
                 GetAllGmailContacts()
             End If
-            If gcf Or f Is Nothing Then
+            If gmailFetchFailed Or f Is Nothing Then
                 Return "Cant fetch Gmail contacts. Check Firewall and Proxy settings. "
             End If
         End If
@@ -189,7 +190,7 @@ Partial Public Class Form1
             Refresh2()
             Dim r(36) As String
             For c = 0 To 36
-                r(c) = ouconta(i, c)
+                r(c) = contactRows(i, c)
             Next
             ' Column 23 is the business fax and 24 the home fax; the writers take the home fax
             ' first. No fetch reads a photo.
@@ -215,10 +216,10 @@ Partial Public Class Form1
         Next
 
         ' A batch request takes at most 100 entries.
-        For k = 0 To Rfd.Count - 1 Step 100
+        For k = 0 To newGmailContacts.Count - 1 Step 100
             Label4.Text = "Adding new contacts to Gmail ..."
             Refresh2()
-            For Each c As Contact In cr.Batch(Rfd.GetRange(k, Math.Min(100, Rfd.Count - k)), f, GDataBatchOperationType.insert).Entries
+            For Each c As Contact In cr.Batch(newGmailContacts.GetRange(k, Math.Min(100, newGmailContacts.Count - k)), f, GDataBatchOperationType.insert).Entries
                 If c.BatchData.Status.Code = 201 Then
                     cnt_run = cnt_run + 1
                     CNT_OK = CNT_OK + 1
@@ -227,7 +228,7 @@ Partial Public Class Form1
                 End If
             Next
         Next
-        Rfd.Clear()
+        newGmailContacts.Clear()
         Return Nothing
     End Function
 

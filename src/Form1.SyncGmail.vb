@@ -11,11 +11,11 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Brings one address-book record into the contacts account. A match on first, middle and last
-    ''' name against the parallel arrays nme1, nme1a and nme1b picks the existing entry ecn2(Indx),
-    ''' which is compared field by field and sent back with one Update call only if something
-    ''' changed. Without a match, a new contact is built and queued in Rfd for a later batch insert.
-    ''' Errors from either path are written to the error log and never rethrown, so one bad record
-    ''' does not stop the caller's run.
+    ''' name against the parallel arrays gmailGivenNames, gmailAdditionalNames and gmailFamilyNames
+    ''' picks the existing entry gmailContacts(Indx), which is compared field by field and sent back
+    ''' with one Update call only if something changed. Without a match, a new contact is built and
+    ''' queued in newGmailContacts for a later batch insert. Errors from either path are written to
+    ''' the error log and never rethrown, so one bad record does not stop the caller's run.
     ''' </summary>
     Sub SyncGmail(ByVal FullName As String, ByVal Email1 As String, ByVal Email2 As String, ByVal Email3 As String, ByVal HomeAddress As String _
             , ByVal HomeAddressStreet As String, ByVal HomeAddressCity As String, ByVal HomeAddressPostalCode As String, ByVal HomeAddressPostOfficeBox As String _
@@ -126,15 +126,15 @@ Partial Public Class Form1
 
             If fnm1 = True Then
 
-                Indx = Array.IndexOf(nme1, first, FirstNameIndex)
+                Indx = Array.IndexOf(gmailGivenNames, first, FirstNameIndex)
 
                 If Indx > -1 Then
                     If fnmh = True Then
                         ' VB string equality treats Nothing and "" as equal, so an entry stored as
                         ' Nothing matches an empty middle name here.
-                        If nme1a(Indx) = middle Then
+                        If gmailAdditionalNames(Indx) = middle Then
                             If fnm2 Then
-                                If nme1b(Indx) = last Then
+                                If gmailFamilyNames(Indx) = last Then
                                     Contact_Found = True
                                 Else
                                     FirstNameIndex = Indx + 1
@@ -144,7 +144,7 @@ Partial Public Class Form1
                                 ' Without a last name in the record, only entries whose last name
                                 ' is also Nothing count as a match. An entry with any last name is
                                 ' skipped.
-                                If nme1b(Indx) Is Nothing Then
+                                If gmailFamilyNames(Indx) Is Nothing Then
                                     Contact_Found = True
                                 Else
                                     FirstNameIndex = Indx + 1
@@ -162,16 +162,16 @@ Partial Public Class Form1
                         ' When the record has no middle name, only entries whose middle name is
                         ' Nothing can match. This keeps "John Smith" from matching "John Paul
                         ' Smith".
-                        If nme1a(Indx) Is Nothing Then
+                        If gmailAdditionalNames(Indx) Is Nothing Then
                             If fnm2 Then
-                                If nme1b(Indx) = last Then
+                                If gmailFamilyNames(Indx) = last Then
                                     Contact_Found = True
                                 Else
                                     FirstNameIndex = Indx + 1
                                     Continue Do
                                 End If
                             Else
-                                If nme1b(Indx) Is Nothing Then
+                                If gmailFamilyNames(Indx) Is Nothing Then
                                     Contact_Found = True
                                 Else
                                     FirstNameIndex = Indx + 1
@@ -192,21 +192,21 @@ Partial Public Class Form1
 
             ElseIf fnmh = True Then
 
-                Indx = Array.IndexOf(nme1a, middle, FirstNameIndex)
+                Indx = Array.IndexOf(gmailAdditionalNames, middle, FirstNameIndex)
 
                 If Indx > -1 Then
                     ' This branch is reached only when the record has no first name, so a
                     ' candidate must also lack a first name to be the same person.
-                    If nme1(Indx) Is Nothing Then
+                    If gmailGivenNames(Indx) Is Nothing Then
                         If fnm2 Then
-                            If nme1b(Indx) = last Then
+                            If gmailFamilyNames(Indx) = last Then
                                 Contact_Found = True
                             Else
                                 FirstNameIndex = Indx + 1
                                 Continue Do
                             End If
                         Else
-                            If nme1b(Indx) Is Nothing Then
+                            If gmailFamilyNames(Indx) Is Nothing Then
                                 Contact_Found = True
                             Else
                                 FirstNameIndex = Indx + 1
@@ -225,18 +225,18 @@ Partial Public Class Form1
                 End If
 
             Else
-                Indx = Array.IndexOf(nme1b, last, FirstNameIndex)
+                Indx = Array.IndexOf(gmailFamilyNames, last, FirstNameIndex)
                 If Indx > -1 Then
                     ' Last-name-only search: a candidate matches only if it has neither first nor
                     ' middle name.
-                    If nme1(Indx) Is Nothing And nme1a(Indx) Is Nothing Then
+                    If gmailGivenNames(Indx) Is Nothing And gmailAdditionalNames(Indx) Is Nothing Then
                         ' This is reached only when the record has no name part at all. The loop
                         ' exits with Contact_Found False, so the record always goes down the
                         ' insert path.
                         If fnm2 = False Then
                             Exit Do
                         Else
-                            If nme1b(Indx) = last Then
+                            If gmailFamilyNames(Indx) = last Then
                                 Contact_Found = True
                             Else
                                 FirstNameIndex = Indx + 1
@@ -257,9 +257,9 @@ Partial Public Class Form1
         Loop
         If Contact_Found Then
 
-            ' Indx is still the array position of the matched name, and ecn2 is indexed in step
-            ' with the name arrays.
-            Cont = ecn2(Indx)
+            ' Indx is still the array position of the matched name, and gmailContacts is indexed in
+            ' step with the name arrays.
+            Cont = gmailContacts(Indx)
 
             Try
                 Dim UPD As Integer = 0
@@ -1439,11 +1439,11 @@ Partial Public Class Form1
                         For p As Integer = 0 To Grpsplit.Length - 1
                             GWmttu = False
                             ' Each comma-separated group name is trimmed and checked against the
-                            ' first GrptCnt entries of Grpta. An unknown name is created through
-                            ' InsGroup, and GetGroups runs before FindRef so the new group can be
-                            ' found.
-                            For t As Integer = 0 To GrptCnt - 1
-                                If Grpsplit(p).TrimStart.TrimEnd = Grpta(t).TrimEnd.TrimStart Then
+                            ' first groupCount entries of groupTitles. An unknown name is created
+                            ' through InsGroup, and GetGroups runs before FindRef so the new group
+                            ' can be found.
+                            For t As Integer = 0 To groupCount - 1
+                                If Grpsplit(p).TrimStart.TrimEnd = groupTitles(t).TrimEnd.TrimStart Then
                                     GWmttu = True
                                     Exit For
                                 End If
@@ -1759,8 +1759,8 @@ Partial Public Class Form1
                         Grpsplit = Grpc.Split(",")
                         For p As Integer = 0 To Grpsplit.Length - 1
                             GW_mttu = False
-                            For t As Integer = 0 To GrptCnt - 1
-                                If Grpsplit(p).TrimEnd.TrimStart = Grpta(t).TrimStart.TrimEnd Then
+                            For t As Integer = 0 To groupCount - 1
+                                If Grpsplit(p).TrimEnd.TrimStart = groupTitles(t).TrimStart.TrimEnd Then
                                     GW_mttu = True
                                     Exit For
                                 End If
@@ -1789,10 +1789,10 @@ Partial Public Class Form1
                 ' Only contacts with at least one field set are queued for the batch insert. Empty
                 ' records are counted as done without being sent.
                 If RT = 1 Then
-                    ' The entry is marked as a batch insert operation so that Rfd can be sent as a
-                    ' single batch request.
+                    ' The entry is marked as a batch insert operation so that newGmailContacts can
+                    ' be sent as a single batch request.
                     NC.BatchData = New Google.GData.Client.GDataBatchEntryData("insert", Google.GData.Client.GDataBatchOperationType.insert)
-                    Rfd.Add(NC)
+                    newGmailContacts.Add(NC)
 
                 Else
                     cnt_run = cnt_run + 1

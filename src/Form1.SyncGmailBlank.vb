@@ -14,8 +14,8 @@ Partial Public Class Form1
     ''' local value overwrites the online one, and an empty local field clears the online field,
     ''' except groups, which are only ever added. A contact with a match is updated in place and
     ''' sent with cr.Update only if something changed. A contact with no match is built from its
-    ''' non-empty fields and queued in Rfd for a batch insert. A SystemException inside either
-    ''' branch is caught and logged, so one bad contact does not stop the caller's loop.
+    ''' non-empty fields and queued in newGmailContacts for a batch insert. A SystemException inside
+    ''' either branch is caught and logged, so one bad contact does not stop the caller's loop.
     ''' </summary>
     Public Sub SyncGmailBlank(ByVal Email1 As String, ByVal Email2 As String, ByVal Email3 As String, ByVal HomeAddress As String, ByVal HomeAddressStreet As String, ByVal HomeAddressCity As String, ByVal HomeAddressPostalCode As String, ByVal HomeAddressPostOfficeBox As String, ByVal HomeAddressState As String, ByVal HomeAddressCountry As String, ByVal BusinessAddress As String, ByVal BusinessAddressStreet As String, ByVal BusinessAddressCity As String, ByVal BusinessAddressPostalCode As String, ByVal BusinessAddressPostOfficeBox As String, ByVal BusinessAddressState As String, ByVal BusinessAddressCountry As String, ByVal MobileNumber As String, ByVal Home1Telephone As String, ByVal Home2Telephone As String, ByVal Business1Telephone As String, ByVal Business2Telephone As String, ByVal HomeFax As String, ByVal BusinessFax As String, ByVal webpage As String, ByVal jobti As String, ByVal comp As String, ByVal notes As String, ByVal Grpc As String, ByVal Pht As String)
         ' Every field goes through TrimSp first, so every later test and comparison works on the
@@ -78,30 +78,30 @@ Partial Public Class Form1
             End If
         End If
 
-        ' nme2, nme and ecn2 are read at the same index, so the three arrays must stay the same
-        ' length and in the same order.
+        ' gmailFirstEmails, gmailFullNames and gmailContacts are read at the same index, so the
+        ' three arrays must stay the same length and in the same order.
         Dim ourContact As Contact
         Dim ContactFound As Boolean = False
         Dim InxArr As Integer
         Dim pStart As Integer = 0
         ' Each pass scans for Email1, then Email2, then Email3, starting at pStart. A hit whose
-        ' nme slot is non-empty is skipped: pStart moves past it and the pass restarts from
-        ' Email1. pStart is shared, so after a skip all three scans resume from that position. A
-        ' later hit overwrites ourContact, so a match on Email3 wins over one on Email1. The loop
+        ' gmailFullNames slot is non-empty is skipped: pStart moves past it and the pass restarts
+        ' from Email1. pStart is shared, so after a skip all three scans resume from that position.
+        ' A later hit overwrites ourContact, so a match on Email3 wins over one on Email1. The loop
         ' ends with Exit Do once a pass completes without a skip.
         Do
 
             'First Email Scan
             If Email1 <> "" And Email1 IsNot Nothing Then
-                ' Array.IndexOf returns -1 when the address is not in nme2 at or after pStart,
-                ' which leaves ContactFound unchanged.
-                InxArr = Array.IndexOf(nme2, Email1, pStart)
+                ' Array.IndexOf returns -1 when the address is not in gmailFirstEmails at or after
+                ' pStart, which leaves ContactFound unchanged.
+                InxArr = Array.IndexOf(gmailFirstEmails, Email1, pStart)
                 If InxArr > 0 Then
-                    ' An index counts as a match only while its nme entry is empty. Otherwise the
-                    ' search continues past it.
-                    If nme(InxArr) = "" Then
+                    ' An index counts as a match only while its gmailFullNames entry is empty.
+                    ' Otherwise the search continues past it.
+                    If gmailFullNames(InxArr) = "" Then
                         ContactFound = True
-                        ourContact = ecn2(InxArr)
+                        ourContact = gmailContacts(InxArr)
                     Else
                         pStart = InxArr + 1
                         Continue Do
@@ -111,11 +111,11 @@ Partial Public Class Form1
 
             'Second Email Scan
             If Email2 <> "" And Email2 IsNot Nothing Then
-                InxArr = Array.IndexOf(nme2, Email2, pStart)
+                InxArr = Array.IndexOf(gmailFirstEmails, Email2, pStart)
                 If InxArr > 0 Then
-                    If nme(InxArr) = "" Then
+                    If gmailFullNames(InxArr) = "" Then
                         ContactFound = True
-                        ourContact = ecn2(InxArr)
+                        ourContact = gmailContacts(InxArr)
                     Else
                         pStart = InxArr + 1
                         Continue Do
@@ -125,11 +125,11 @@ Partial Public Class Form1
 
             'Third Email Scan
             If Email3 <> "" And Email3 IsNot Nothing Then
-                InxArr = Array.IndexOf(nme2, Email3, pStart)
+                InxArr = Array.IndexOf(gmailFirstEmails, Email3, pStart)
                 If InxArr > 0 Then
-                    If nme(InxArr) = "" Then
+                    If gmailFullNames(InxArr) = "" Then
                         ContactFound = True
-                        ourContact = ecn2(InxArr)
+                        ourContact = gmailContacts(InxArr)
                     Else
                         pStart = InxArr + 1
                         Continue Do
@@ -1181,15 +1181,15 @@ Partial Public Class Form1
                     ' name, so the size declared here sets no limit.
                     Dim Grp1(1000) As String
                     ' "Friends, Work" splits into "Friends" and " Work". Names are trimmed for the
-                    ' Grpta check, but InsGroup and FindRef receive the untrimmed part.
+                    ' groupTitles check, but InsGroup and FindRef receive the untrimmed part.
                     Grp1 = Grpc.Split(",")
 
                     For h As Integer = 0 To Grp1.Length - 1
                         gfnd = False
-                        ' Only the first GrptCnt entries of Grpta are checked, so GrptCnt must not
-                        ' exceed the length of Grpta.
-                        For g As Integer = 0 To GrptCnt - 1
-                            If Grp1(h).TrimEnd.TrimStart = Grpta(g).TrimEnd.TrimStart Then
+                        ' Only the first groupCount entries of groupTitles are checked, so
+                        ' groupCount must not exceed the length of groupTitles.
+                        For g As Integer = 0 To groupCount - 1
+                            If Grp1(h).TrimEnd.TrimStart = groupTitles(g).TrimEnd.TrimStart Then
                                 gfnd = True
                                 Exit For
                             End If
@@ -1422,8 +1422,8 @@ Partial Public Class Form1
 
                     For h As Integer = 0 To Grp1.Length - 1
                         gfnd = False
-                        For g As Integer = 0 To GrptCnt - 1
-                            If Grp1(h).TrimEnd.TrimStart = Grpta(g).TrimEnd.TrimStart Then
+                        For g As Integer = 0 To groupCount - 1
+                            If Grp1(h).TrimEnd.TrimStart = groupTitles(g).TrimEnd.TrimStart Then
                                 gfnd = True
                                 Exit For
                             End If
@@ -1443,9 +1443,10 @@ Partial Public Class Form1
 
                 If nts = 1 Then
                     ' The contact is not sent here. It gets insert batch data and is queued in
-                    ' Rfd, and the counters for queued contacts are not touched in this method.
+                    ' newGmailContacts, and the counters for queued contacts are not touched in this
+                    ' method.
                     newContact.BatchData = New GDataBatchEntryData("insert", GDataBatchOperationType.insert)
-                    Rfd.Add(newContact)
+                    newGmailContacts.Add(newContact)
                 Else
                     cnt_run = cnt_run + 1 : CNT_OK = CNT_OK + 1
                 End If

@@ -9,9 +9,9 @@ Partial Public Class Form1
     ''' Brings one desktop contact, keyed by company only, into the online contact list. When a
     ''' matching entry is found, every field passed here is made to match the desktop values: a
     ''' non-empty value is written, and an empty one clears or removes what the online entry holds.
-    ''' Without a match, a new contact with the non-empty values is queued in Rfd. Group names in
-    ''' Grpc are comma separated. Errors that derive from SystemException inside the two Try blocks
-    ''' are logged with WriteErrorLog, not raised.
+    ''' Without a match, a new contact with the non-empty values is queued in newGmailContacts.
+    ''' Group names in Grpc are comma separated. Errors that derive from SystemException inside the
+    ''' two Try blocks are logged with WriteErrorLog, not raised.
     ''' </summary>
     Public Sub SyncGmailBlank2(ByVal HomeAddress As String, ByVal HomeAddressStreet As String, ByVal HomeAddressCity As String, ByVal HomeAddressPostalCode As String, ByVal HomeAddressPostOfficeBox As String, ByVal HomeAddressState As String, ByVal HomeAddressCountry As String, ByVal BusinessAddress As String, ByVal BusinessAddressStreet As String, ByVal BusinessAddressCity As String, ByVal BusinessAddressPostalCode As String, ByVal BusinessAddressPostOfficeBox As String, ByVal BusinessAddressState As String, ByVal BusinessAddressCountry As String, ByVal MobileNumber As String, ByVal Home1Telephone As String, ByVal Home2Telephone As String, ByVal Business1Telephone As String, ByVal Business2Telephone As String, ByVal HomeFax As String, ByVal BusinessFax As String, ByVal webpage As String, ByVal jobti As String, ByVal comp As String, ByVal notes As String, ByVal Grpc As String, ByVal Pht As String)
         Dim blfound As Boolean
@@ -88,18 +88,18 @@ Partial Public Class Form1
         Dim ct As Integer = 0
         Dim lt As New Int32
         blfound = False
-        ' Looks up the company in nme5 and accepts a hit only where nme at the same index is
-        ' empty, so a cached entry that carries a name is never matched by company alone. After a
-        ' rejected hit the search restarts one past it. Example: nme5 holds comp at 3 and 7 and
-        ' nme(3) is "a". The first pass sets ct to 4, the second finds 7 and, if nme(7) is empty,
-        ' takes ecn2(7). Array.IndexOf returns -1 on a miss, which ends the loop with blfound
-        ' still False.
+        ' Looks up the company in gmailCompanies and accepts a hit only where gmailFullNames at the
+        ' same index is empty, so a cached entry that carries a name is never matched by company
+        ' alone. After a rejected hit the search restarts one past it. Example: gmailCompanies holds
+        ' comp at 3 and 7 and gmailFullNames(3) is "a". The first pass sets ct to 4, the second
+        ' finds 7 and, if gmailFullNames(7) is empty, takes gmailContacts(7). Array.IndexOf returns
+        ' -1 on a miss, which ends the loop with blfound still False.
         While comp <> "" And comp IsNot Nothing
-            lt = Array.IndexOf(nme5, comp, ct)
+            lt = Array.IndexOf(gmailCompanies, comp, ct)
             If lt > 0 Then
-                If nme(lt) = "" Then
+                If gmailFullNames(lt) = "" Then
                     blfound = True
-                    entry = ecn2(lt)
+                    entry = gmailContacts(lt)
                     Exit While
                 Else
                     ct = lt + 1
@@ -1084,18 +1084,18 @@ Partial Public Class Form1
                         cefhj = Grpc.Split(",")
                         For brfs As Integer = 0 To cefhj.Length - 1
                             orgnotfnd = False
-                            For fmbr As Integer = 0 To GrptCnt - 1
+                            For fmbr As Integer = 0 To groupCount - 1
                                 ' Both sides are compared with outer whitespace removed, and the
                                 ' comparison is case sensitive.
-                                If cefhj(brfs).TrimEnd.TrimStart = Grpta(fmbr).TrimEnd.TrimStart Then
+                                If cefhj(brfs).TrimEnd.TrimStart = groupTitles(fmbr).TrimEnd.TrimStart Then
 
                                     orgnotfnd = True
                                     Exit For
                                 End If
                             Next
-                            ' A name not found among the first GrptCnt entries of Grpta is created
-                            ' with InsGroup, and GetGroups runs, before FindRef is asked for its
-                            ' reference below.
+                            ' A name not found among the first groupCount entries of groupTitles is
+                            ' created with InsGroup, and GetGroups runs, before FindRef is asked for
+                            ' its reference below.
                             If orgnotfnd = False Then
                                 InsGroup(cefhj(brfs))
 
@@ -1384,8 +1384,8 @@ Partial Public Class Form1
                         cefhj = Grpc.Split(",")
                         For brfs As Integer = 0 To cefhj.Length - 1
                             orgnotfnd = False
-                            For fmbr As Integer = 0 To GrptCnt - 1
-                                If cefhj(brfs).TrimEnd.TrimStart = Grpta(fmbr).TrimEnd.TrimStart Then
+                            For fmbr As Integer = 0 To groupCount - 1
+                                If cefhj(brfs).TrimEnd.TrimStart = groupTitles(fmbr).TrimEnd.TrimStart Then
 
                                     orgnotfnd = True
                                     Exit For
@@ -1410,15 +1410,15 @@ Partial Public Class Form1
 
 
 
-                ' New contacts are not sent here. They are marked as batch inserts, added to Rfd,
-                ' and not counted in cnt_run or CNT_OK at this point. A contact with nothing to
-                ' set is counted as done without any request.
+                ' New contacts are not sent here. They are marked as batch inserts, added to
+                ' newGmailContacts, and not counted in cnt_run or CNT_OK at this point. A contact
+                ' with nothing to set is counted as done without any request.
                 If nblsd = 1 Then
 
                     ' Every queued entry gets the same batch id text and the insert operation.
                     nConE.BatchData = New GDataBatchEntryData("insert", GDataBatchOperationType.insert)
 
-                    Rfd.Add(nConE)
+                    newGmailContacts.Add(nConE)
 
                 Else
                     cnt_run = cnt_run + 1

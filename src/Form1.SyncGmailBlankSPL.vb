@@ -14,14 +14,14 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Dim cnt_Tote As Integer
-    Dim nme2(9999) As String
-    Dim nme3(9999) As String
-    Dim nme4(9999) As String
+    Dim gmailFirstEmails(9999) As String
+    Dim gmailSecondEmails(9999) As String
+    Dim gmailThirdEmails(9999) As String
 
     ''' <summary>
     ''' Creates a new contact in the signed-in user's online address book unless one of its three
-    ''' emails is already listed in nme2, nme3 or nme4. Every field is trimmed first, and only
-    ''' non-empty values are sent.
+    ''' emails is already listed in gmailFirstEmails, gmailSecondEmails or gmailThirdEmails. Every
+    ''' field is trimmed first, and only non-empty values are sent.
     ''' </summary>
     Public Sub SyncGmailBlankSPL(ByVal Email1 As String, ByVal Email2 As String, ByVal Email3 As String, ByVal HomeAddress As String, ByVal HomeAddressStreet As String, ByVal HomeAddressCity As String, ByVal HomeAddressPostalCode As String, ByVal HomeAddressPostOfficeBox As String, ByVal HomeAddressState As String, ByVal HomeAddressCountry As String, ByVal BusinessAddress As String, ByVal BusinessAddressStreet As String, ByVal BusinessAddressCity As String, ByVal BusinessAddressPostalCode As String, ByVal BusinessAddressPostOfficeBox As String, ByVal BusinessAddressState As String, ByVal BusinessAddressCountry As String, ByVal MobileNumber As String, ByVal Home1Telephone As String, ByVal Home2Telephone As String, ByVal Business1Telephone As String, ByVal Business2Telephone As String, ByVal HomeFax As String, ByVal BusinessFax As String, ByVal webpage As String, ByVal jobti As String, ByVal comp As String, ByVal notes As String, ByVal Grpc As String, ByVal Pht As String)
         Email1 = TrimSp(Email1)
@@ -66,30 +66,30 @@ Partial Public Class Form1
         End If
         Dim IndexListMatch As Integer
         If Email1 <> "" And Not Email1 Is Nothing Then
-            ' ecn2 is read at the position found in nme2, nme3 or nme4, so each of those arrays
-            ' must line up with ecn2 entry for entry. Array.IndexOf returns -1 when the email is
-            ' absent, and it throws if the array itself is Nothing, which here happens outside any
-            ' Try.
-            IndexListMatch = Array.IndexOf(nme2, Email1)
+            ' gmailContacts is read at the position found in gmailFirstEmails, gmailSecondEmails or
+            ' gmailThirdEmails, so each of those arrays must line up with gmailContacts entry for
+            ' entry. Array.IndexOf returns -1 when the email is absent, and it throws if the array
+            ' itself is Nothing, which here happens outside any Try.
+            IndexListMatch = Array.IndexOf(gmailFirstEmails, Email1)
             If IndexListMatch > 0 Then
                 Conxists = True
                 ' A later match overwrites ecnte. Only Conxists decides the outcome: any single
                 ' matching email means the contact is not inserted.
-                ecnte = ecn2(IndexListMatch)
+                ecnte = gmailContacts(IndexListMatch)
             End If
         End If
         If Email2 <> "" And Not Email2 Is Nothing Then
-            IndexListMatch = Array.IndexOf(nme3, Email2)
+            IndexListMatch = Array.IndexOf(gmailSecondEmails, Email2)
             If IndexListMatch > 0 Then
                 Conxists = True
-                ecnte = ecn2(IndexListMatch)
+                ecnte = gmailContacts(IndexListMatch)
             End If
         End If
         If Email3 <> "" And Not Email3 Is Nothing Then
-            IndexListMatch = Array.IndexOf(nme4, Email3)
+            IndexListMatch = Array.IndexOf(gmailThirdEmails, Email3)
             If IndexListMatch > 0 Then
                 Conxists = True
-                ecnte = ecn2(IndexListMatch)
+                ecnte = gmailContacts(IndexListMatch)
             End If
         End If
         Try

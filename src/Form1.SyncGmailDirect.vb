@@ -14,12 +14,12 @@ Partial Public Class Form1
     Dim cnt_run As Integer
     Dim p_nm As String = " "
     ''' <summary>
-    ''' These arrays are parallel to each other and to ecn2. Index k of each must describe the same
-    ''' contact, because a position found in a name array is used directly to pick the contact in
-    ''' ecn2.
+    ''' These arrays are parallel to each other and to gmailContacts. Index k of each must describe
+    ''' the same contact, because a position found in a name array is used directly to pick the
+    ''' contact in gmailContacts.
     ''' </summary>
-    Dim nme1(9999), nme1a(9999), nme1b(9999) As String
-    Dim ecn2(9999) As Contact
+    Dim gmailGivenNames(9999), gmailAdditionalNames(9999), gmailFamilyNames(9999) As String
+    Dim gmailContacts(9999) As Contact
 
     ''' <summary>
     ''' This writes one person to the contacts account. It updates the first entry whose given,
@@ -59,18 +59,18 @@ Partial Public Class Form1
         ' ends the loop with -1 once no candidates remain. Example: given names
         ' {"Ann","Bob","Ann"}, middle names all Nothing, family names {"Lee","Kay","Ray"}, input
         ' Ann/Nothing/Ray. The first pass finds 0, where "Lee" does not match, so i becomes 1. The
-        ' next pass finds 2, which matches, so ecn2(2) is updated.
+        ' next pass finds 2, which matches, so gmailContacts(2) is updated.
         Do
 
             If frst Then
-                pos = Array.IndexOf(nme1, first, i)
+                pos = Array.IndexOf(gmailGivenNames, first, i)
                 If pos > -1 Then
                     If mdl Then
                         ' VB's string = treats Nothing and "" as equal. So an empty input middle
                         ' name also matches a stored Nothing here.
-                        If nme1a(pos) = middle Then
+                        If gmailAdditionalNames(pos) = middle Then
                             If lst Then
-                                If nme1b(pos) = last Then
+                                If gmailFamilyNames(pos) = last Then
                                     NV = True
                                     Exit Do
                                 Else
@@ -80,7 +80,7 @@ Partial Public Class Form1
                                 ' A name part missing from the input matches only a stored
                                 ' Nothing. A stored empty string fails the Is Nothing test, and
                                 ' that candidate is skipped.
-                                If nme1b(pos) Is Nothing Then
+                                If gmailFamilyNames(pos) Is Nothing Then
                                     NV = True
                                     Exit Do
                                 Else
@@ -91,16 +91,16 @@ Partial Public Class Form1
                             i = pos + 1
                         End If
                     Else
-                        If nme1a(pos) Is Nothing Then
+                        If gmailAdditionalNames(pos) Is Nothing Then
                             If lst Then
-                                If nme1b(pos) = last Then
+                                If gmailFamilyNames(pos) = last Then
                                     NV = True
                                     Exit Do
                                 Else
                                     i = pos + 1
                                 End If
                             Else
-                                If nme1b(pos) Is Nothing Then
+                                If gmailFamilyNames(pos) Is Nothing Then
                                     NV = True
                                     Exit Do
                                 Else
@@ -116,18 +116,18 @@ Partial Public Class Form1
                     Exit Do
                 End If
             ElseIf mdl Then
-                pos = Array.IndexOf(nme1a, middle, i)
+                pos = Array.IndexOf(gmailAdditionalNames, middle, i)
                 If pos > -1 Then
-                    If nme1(pos) Is Nothing Then
+                    If gmailGivenNames(pos) Is Nothing Then
                         If lst Then
-                            If nme1b(pos) = last Then
+                            If gmailFamilyNames(pos) = last Then
                                 NV = True
                                 Exit Do
                             Else
                                 i = pos + 1
                             End If
                         Else
-                            If nme1b(pos) Is Nothing Then
+                            If gmailFamilyNames(pos) Is Nothing Then
                                 NV = True
                                 Exit Do
                             Else
@@ -144,11 +144,11 @@ Partial Public Class Form1
             Else
                 ' This branch is reached only when both given and middle names are Nothing, so a
                 ' candidate must have both of those stored as Nothing.
-                pos = Array.IndexOf(nme1b, last, i)
+                pos = Array.IndexOf(gmailFamilyNames, last, i)
                 If pos > -1 Then
-                    If nme1(pos) Is Nothing And nme1a(pos) Is Nothing Then
+                    If gmailGivenNames(pos) Is Nothing And gmailAdditionalNames(pos) Is Nothing Then
                         If lst Then
-                            If nme1b(pos) = last Then
+                            If gmailFamilyNames(pos) = last Then
                                 NV = True
                                 Exit Do
                             Else
@@ -170,7 +170,7 @@ Partial Public Class Form1
         If NV Then
             ' pos still holds the index where the search stopped, so it points at the matched
             ' contact.
-            ec2 = ecn2(pos)
+            ec2 = gmailContacts(pos)
             Try
 
                 Dim chg1, chg As Integer

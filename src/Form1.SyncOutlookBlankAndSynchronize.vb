@@ -11,16 +11,16 @@ Partial Public Class Form1
     ''' <summary>
     ''' Holds ComboBox1's index while the second profile runs.
     ''' </summary>
-    Private sfr As Integer
+    Private savedFolderIndex As Integer
     ''' <summary>
     ''' Set to 1 or 2 to mark which profile's credentials are in usr and pwd.
     ''' </summary>
-    Private runtes As Integer
+    Private currentProfile As Integer
     ''' <summary>
     ''' Result text is appended per profile, starting with "Profile1 : ".
     ''' </summary>
-    Private Rlt As String
-    Private Rfd As New List(Of Google.Contacts.Contact)
+    Private syncResult As String
+    Private newGmailContacts As New List(Of Google.Contacts.Contact)
 
     Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
     Friend WithEvents ContextMenuStrip1 As System.Windows.Forms.ContextMenuStrip
@@ -367,8 +367,8 @@ Partial Public Class Form1
     End Sub
     ''' <summary>
     ''' Validates the category selections, then syncs profile 1 and, only when CheckBox8 and
-    ''' RadioButton1 are both checked, profile 2. Rlt gathers the result text of both runs for the
-    ''' label and the balloon.
+    ''' RadioButton1 are both checked, profile 2. syncResult gathers the result text of both runs
+    ''' for the label and the balloon.
     ''' </summary>
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         If CheckBox2.Checked = True AndAlso (ComboBox4.Text Is Nothing Or ComboBox4.Text = "") Then
@@ -379,31 +379,31 @@ Partial Public Class Form1
             MessageBox.Show("Select a Outlook Category to sync or Deselect Outlook Categories checkbox ...", "Outlook Category Not Selected", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
         End If
-        ' Rfd is cleared once before both runs, so entries from both profiles accumulate in one
-        ' list.
-        Rfd.Clear()
-        Rlt = "Profile1 : "
+        ' newGmailContacts is cleared once before both runs, so entries from both profiles
+        ' accumulate in one list.
+        newGmailContacts.Clear()
+        syncResult = "Profile1 : "
         usr = usr1
         pwd = pwd1
-        runtes = 1
+        currentProfile = 1
         Sync()
         If CheckBox8.Checked = True And RadioButton1.Checked = True Then
             usr = usr2
             pwd = pwd2
-            runtes = 2
+            currentProfile = 2
             ' For the second run ComboBox1 is switched to ComboBox5's index and locked. The saved
             ' index is restored afterwards.
-            sfr = ComboBox1.SelectedIndex
+            savedFolderIndex = ComboBox1.SelectedIndex
             ComboBox1.SelectedIndex = ComboBox5.SelectedIndex
             ComboBox1.Enabled = False
-            Rlt = Rlt & "Profile2 : "
+            syncResult = syncResult & "Profile2 : "
             Sync()
             ComboBox1.Enabled = True
-            ComboBox1.SelectedIndex = sfr
-            Label4.Text = Rlt
+            ComboBox1.SelectedIndex = savedFolderIndex
+            Label4.Text = syncResult
             Refresh2()
         End If
-        Label4.Text = Rlt
+        Label4.Text = syncResult
         Refresh2()
     End Sub
     ''' <summary>

@@ -8,8 +8,8 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
 
-    Dim Grpta(9999) As String
-    Dim Grptref(9999) As String
+    Dim groupTitles(9999) As String
+    Dim groupSelfUris(9999) As String
 
 
     Sub SyncOutlookBlankSPL(ByVal Email1 As String, ByVal Email2 As String, ByVal Email3 As String, ByVal HomeAddress As String, ByVal HomeAddressStreet As String, ByVal HomeAddressCity As String, ByVal HomeAddressPostalCode As String, ByVal HomeAddressPostOfficeBox As String, ByVal HomeAddressState As String, ByVal HomeAddressCountry As String, ByVal BusinessAddress As String, ByVal BusinessAddressStreet As String, ByVal BusinessAddressCity As String, ByVal BusinessAddressPostalCode As String, ByVal BusinessAddressPostOfficeBox As String, ByVal BusinessAddressState As String, ByVal BusinessAddressCountry As String, ByVal MobileNumber As String, ByVal Home1Telephone As String, ByVal Home2Telephone As String, ByVal Business1Telephone As String, ByVal Business2Telephone As String, ByVal HomeFax As String, ByVal BusinessFax As String, ByVal webpage As String, ByVal jobti As String, ByVal comp As String, ByVal notes As String, ByVal Grpc As String, ByVal Pht As String)
@@ -179,13 +179,13 @@ Partial Public Class Form1
         Title = Title.TrimStart.TrimEnd
         Dim ka As String = ""
         Dim Pos As Integer = -1
-        ' Grpta and Grptref are parallel arrays, so a title's reference sits at the same index.
-        ' IndexOf is an exact match, which is why the title is trimmed first.
-        Pos = Array.IndexOf(Grpta, Title)
+        ' groupTitles and groupSelfUris are parallel arrays, so a title's reference sits at the same
+        ' index. IndexOf is an exact match, which is why the title is trimmed first.
+        Pos = Array.IndexOf(groupTitles, Title)
 
 
         If (Pos > -1) Then
-            ka = Grptref(Pos)
+            ka = groupSelfUris(Pos)
         End If
 
         ' Returns "" when the title is not found.

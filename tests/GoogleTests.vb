@@ -21,11 +21,11 @@ Public Class GoogleTests
         Reset()
         Dim form = Start()
         SignIn(form, "")
-        Assert.True(String.IsNullOrEmpty(CType(Field(form, "O2PAram"), OAuth2Parameters).AccessToken))
+        Assert.True(String.IsNullOrEmpty(CType(Field(form, "oauthParameters"), OAuth2Parameters).AccessToken))
         Assert.Contains("failed", form.Label23.Text)
 
         SignIn(form, "ann@example.com")
-        Assert.False(String.IsNullOrEmpty(CType(Field(form, "O2PAram"), OAuth2Parameters).AccessToken))
+        Assert.False(String.IsNullOrEmpty(CType(Field(form, "oauthParameters"), OAuth2Parameters).AccessToken))
         Assert.Contains("Signed in", form.Label23.Text)
     End Sub
 
@@ -38,7 +38,7 @@ Public Class GoogleTests
         Next
         Dim form = Start()
         SignIn(form, "ann@example.com")
-        SetField(form, "GoG", "Work")
+        SetField(form, "savedGroup", "Work")
         Click(form.Button11)
         Assert.Equal({"", "Family", "Work"}, form.ComboBox4.Items.Cast(Of String)())
         Assert.Equal("Work", form.ComboBox4.SelectedItem)
