@@ -133,7 +133,7 @@ Partial Public Class Form1
                         ' the last one is kept.
                         For j As Integer = 0 To contactItem.ContactEntry.Websites.Count - 1
                             If contactItem.ContactEntry.Websites(j).Rel = "home-page" Then
-                                contactRows(i, 25) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
+                                contactRows(i, 25) = contactItem.ContactEntry.Websites(j).Href
                             End If
                         Next
                     End If
@@ -150,7 +150,7 @@ Partial Public Class Form1
                         contactRows(i, 31) = contactItem.Organizations(0).Title
                         contactRows(i, 32) = contactItem.Organizations(0).Name
                     End If
-                    contactRows(i, 33) = CType(contactItem, Entry).Content
+                    contactRows(i, 33) = contactItem.Content
 
                     ' Column 34 holds the group names joined by commas, in membership order. A
                     ' contact with no groups leaves it unset.
@@ -334,10 +334,10 @@ Partial Public Class Form1
                             ' home-page goes to 25 and profile to 37. In both cases the last
                             ' matching link wins.
                             If contactItem.ContactEntry.Websites(j).Rel = "home-page" Then
-                                gmailIndexRows(i, 25) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
+                                gmailIndexRows(i, 25) = contactItem.ContactEntry.Websites(j).Href
                             End If
                             If contactItem.ContactEntry.Websites(j).Rel = "profile" Then
-                                gmailIndexRows(i, 37) = CType(contactItem.ContactEntry.Websites(j), ContactsLink).Href
+                                gmailIndexRows(i, 37) = contactItem.ContactEntry.Websites(j).Href
                             End If
                         Next
                     End If
@@ -375,7 +375,7 @@ Partial Public Class Form1
                         gmailIndexRows(i, 32) = contactItem.Organizations(0).Name
                         gmailCompanies(i) = contactItem.Organizations(0).Name
                     End If
-                    gmailIndexRows(i, 33) = CType(contactItem, Entry).Content
+                    gmailIndexRows(i, 33) = contactItem.Content
 
                     For j As Integer = 0 To contactItem.GroupMembership.Count - 1
                         If j <> 0 Then

@@ -329,7 +329,7 @@ Partial Public Class Form1
                 groupTitles(i) = g.Title.TrimStart.TrimEnd
                 ComboBox4.Items.Add(groupTitles(i))
                 ComboBox4.Update()
-                groupSelfUris(i) = DirectCast(g.GroupEntry, Google.GData.Client.AtomEntry).SelfUri.ToString
+                groupSelfUris(i) = g.GroupEntry.SelfUri.ToString
                 groupIds(i) = g.Id
                 i = i + 1
                 groupCount = i
@@ -399,11 +399,11 @@ Partial Public Class Form1
                 ' A COMException here is taken to mean the cached Outlook instance no longer
                 ' answers. A new one is created and tried once more, and a second failure is not
                 ' caught here.
-                otns = DirectCast((app.GetNamespace("MAPI")), Outlook.NameSpace)
+                otns = app.GetNamespace("MAPI")
             Catch ex2 As System.Runtime.InteropServices.COMException
 
                 app = New Outlook.Application
-                otns = DirectCast((app.GetNamespace("MAPI")), Outlook.NameSpace)
+                otns = app.GetNamespace("MAPI")
 
             End Try
 
@@ -899,11 +899,11 @@ Partial Public Class Form1
         Dim otns As Outlook.NameSpace
 
         Try
-            otns = DirectCast((app.GetNamespace("MAPI")), Outlook.NameSpace)
+            otns = app.GetNamespace("MAPI")
         Catch ex2 As System.Runtime.InteropServices.COMException
 
             app = New Outlook.Application
-            otns = DirectCast((app.GetNamespace("MAPI")), Outlook.NameSpace)
+            otns = app.GetNamespace("MAPI")
 
         Catch ex3 As System.InvalidCastException
             MessageBox.Show("Cant Get Namespace.Please try after repairing Outlook", "Namespace Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -918,14 +918,14 @@ Partial Public Class Form1
         Try
             flder = otns.PickFolder
             If flder IsNot Nothing Then
-                pfld = CType(flder.Parent, Outlook.MAPIFolder)
+                pfld = flder.Parent
                 ' Only folders whose default item type is contact are accepted.
-                If CType(flder, Outlook.MAPIFolder).DefaultItemType = Outlook.OlItemType.olContactItem Then
+                If flder.DefaultItemType = Outlook.OlItemType.olContactItem Then
 
-                    ComboBox5.Items.Add(CType(flder, Outlook.MAPIFolder).Name + " in " + pfld.Name)
+                    ComboBox5.Items.Add(flder.Name + " in " + pfld.Name)
                     ' Stored as "EntryID,StoreID" so the folder can be found again in its own
                     ' store.
-                    ComboBox6.Items.Add(CType(flder, Outlook.MAPIFolder).EntryID + "," + CType(flder, Outlook.MAPIFolder).StoreID)
+                    ComboBox6.Items.Add(flder.EntryID + "," + flder.StoreID)
                     ComboBox5.SelectedIndex = ComboBox5.Items.Count - 1
                 Else
                     MessageBox.Show("Selected folder is not a Contact Folder.Select Contact Folder and try.", "Folder Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

@@ -427,8 +427,8 @@ Partial Public Class Form1
                         Dim hpe = False
                         For z As Integer = Cont.ContactEntry.Websites.Count - 1 To 0 Step -1
 
-                            If DirectCast(Cont.ContactEntry.Websites(z), Google.GData.Extensions.LinkAttributesElement).Rel = "home-page" Then
-                                If DirectCast(Cont.ContactEntry.Websites(z), Google.GData.Contacts.ContactsLink).Href <> webpage Then
+                            If Cont.ContactEntry.Websites(z).Rel = "home-page" Then
+                                If Cont.ContactEntry.Websites(z).Href <> webpage Then
                                     Cont.ContactEntry.Websites.RemoveAt(z)
                                     UPD = 1
                                 Else
@@ -461,7 +461,7 @@ Partial Public Class Form1
                     If Cont.ContactEntry.Websites.Count > 0 Then
 
                         For z As Integer = Cont.ContactEntry.Websites.Count - 1 To 0 Step -1
-                            If DirectCast(Cont.ContactEntry.Websites(z), Google.GData.Extensions.LinkAttributesElement).Rel = "home-page" Then
+                            If Cont.ContactEntry.Websites(z).Rel = "home-page" Then
                                 Cont.ContactEntry.Websites.RemoveAt(z)
                                 UPD = 1
                             End If
@@ -1052,7 +1052,7 @@ Partial Public Class Form1
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#mobile" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#mobile" Then
                             TelMob = True
 
                             ITelMob = h
@@ -1061,8 +1061,8 @@ Partial Public Class Form1
                     Next
 
                     If TelMob = True Then
-                        If DirectCast(Cont.Phonenumbers(ITelMob), Google.GData.Extensions.SimpleElement).Value <> MobileNumber Then
-                            DirectCast(Cont.Phonenumbers(ITelMob), Google.GData.Extensions.SimpleElement).Value = MobileNumber
+                        If Cont.Phonenumbers(ITelMob).Value <> MobileNumber Then
+                            Cont.Phonenumbers(ITelMob).Value = MobileNumber
                             UPD = 1
                         End If
 
@@ -1082,7 +1082,7 @@ Partial Public Class Form1
                         Dim TelMob As Boolean = False
                         Dim ITelMob As Integer
                         For h As Integer = 0 To Cont.Phonenumbers.Count - 1
-                            If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#mobile" Then
+                            If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#mobile" Then
                                 TelMob = True
                                 ITelMob = h
                                 Exit For
@@ -1106,7 +1106,7 @@ Partial Public Class Form1
                     Dim Itlh1 As Integer
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#home" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home" Then
                             tlh1 = True
                             Itlh1 = h
                             Exit For
@@ -1114,8 +1114,8 @@ Partial Public Class Form1
                     Next
 
                             If tlh1 = True Then
-                        If DirectCast(Cont.Phonenumbers(Itlh1), Google.GData.Extensions.SimpleElement).Value <> Home1Telephone Then
-                            DirectCast(Cont.Phonenumbers(Itlh1), Google.GData.Extensions.SimpleElement).Value = Home1Telephone
+                        If Cont.Phonenumbers(Itlh1).Value <> Home1Telephone Then
+                            Cont.Phonenumbers(Itlh1).Value = Home1Telephone
                             UPD = 1
                         End If
                     Else
@@ -1132,7 +1132,7 @@ Partial Public Class Form1
                             Dim tlh1 As Boolean = False
                     Dim Itlh1 As Integer
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#home" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home" Then
                             tlh1 = True
 
                                 Itlh1 = h
@@ -1156,7 +1156,7 @@ Partial Public Class Form1
                         Dim cnt As Integer = 0
                         For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#home" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home" Then
                             cnt = cnt + 1
                             If cnt = 2 Then
                                 tlh1 = True
@@ -1170,8 +1170,8 @@ Partial Public Class Form1
 
                     If tlh1 = True Then
 
-                        If DirectCast(Cont.Phonenumbers(Itlh1), Google.GData.Extensions.SimpleElement).Value <> Home2Telephone Then
-                            DirectCast(Cont.Phonenumbers(Itlh1), Google.GData.Extensions.SimpleElement).Value = Home2Telephone
+                        If Cont.Phonenumbers(Itlh1).Value <> Home2Telephone Then
+                            Cont.Phonenumbers(Itlh1).Value = Home2Telephone
                             UPD = 1
                         End If
                     Else
@@ -1192,7 +1192,7 @@ Partial Public Class Form1
                         Dim cnt As Integer = 0
                         For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#home" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home" Then
                             cnt = cnt + 1
                             If cnt = 2 Then
                                 tlh1 = True
@@ -1221,7 +1221,7 @@ Partial Public Class Form1
                     Dim Itlw1 As Integer
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#work" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work" Then
                             tlw1 = True
                             Itlw1 = h
                             Exit For
@@ -1231,8 +1231,8 @@ Partial Public Class Form1
 
                     If tlw1 = True Then
 
-                        If DirectCast(Cont.Phonenumbers(Itlw1), Google.GData.Extensions.SimpleElement).Value <> Business1Telephone Then
-                            DirectCast(Cont.Phonenumbers(Itlw1), Google.GData.Extensions.SimpleElement).Value = Business1Telephone
+                        If Cont.Phonenumbers(Itlw1).Value <> Business1Telephone Then
+                            Cont.Phonenumbers(Itlw1).Value = Business1Telephone
                             UPD = 1
                         End If
                     Else
@@ -1251,7 +1251,7 @@ Partial Public Class Form1
                     Dim Itlw1 As Integer
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#work" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work" Then
                             tlw1 = True
                             Itlw1 = h
                             Exit For
@@ -1275,7 +1275,7 @@ Partial Public Class Form1
                     Dim cnt As Integer = 0
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#work" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work" Then
                             cnt = cnt + 1
                             If cnt = 2 Then
                                 tlw2 = True
@@ -1288,8 +1288,8 @@ Partial Public Class Form1
 
                     If tlw2 = True Then
 
-                        If DirectCast(Cont.Phonenumbers(Itlw2), Google.GData.Extensions.SimpleElement).Value <> Business2Telephone Then
-                            DirectCast(Cont.Phonenumbers(Itlw2), Google.GData.Extensions.SimpleElement).Value = Business2Telephone
+                        If Cont.Phonenumbers(Itlw2).Value <> Business2Telephone Then
+                            Cont.Phonenumbers(Itlw2).Value = Business2Telephone
                             UPD = 1
                         End If
                     Else
@@ -1310,7 +1310,7 @@ Partial Public Class Form1
                     Dim cnt As Integer = 0
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#work" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work" Then
                             cnt = cnt + 1
                             If cnt = 2 Then
                                 tlw2 = True
@@ -1335,7 +1335,7 @@ Partial Public Class Form1
                     Dim Ifxw As Integer
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#work_fax" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work_fax" Then
                             fxw = True
                             Ifxw = h
                             Exit For
@@ -1345,8 +1345,8 @@ Partial Public Class Form1
 
                     If fxw = True Then
 
-                        If DirectCast(Cont.Phonenumbers(Ifxw), Google.GData.Extensions.SimpleElement).Value <> BusinessFax Then
-                            DirectCast(Cont.Phonenumbers(Ifxw), Google.GData.Extensions.SimpleElement).Value = BusinessFax
+                        If Cont.Phonenumbers(Ifxw).Value <> BusinessFax Then
+                            Cont.Phonenumbers(Ifxw).Value = BusinessFax
                             UPD = 1
                         End If
                     Else
@@ -1366,7 +1366,7 @@ Partial Public Class Form1
                     Dim Ifxw As Integer
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#work_fax" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work_fax" Then
                             fxw = True
                             Ifxw = h
                             Exit For
@@ -1386,7 +1386,7 @@ Partial Public Class Form1
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#home_fax" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home_fax" Then
                             fxhm = True
                             Ifxhm = h
                             Exit For
@@ -1396,8 +1396,8 @@ Partial Public Class Form1
 
                     If fxhm = True Then
 
-                        If DirectCast(Cont.Phonenumbers(Ifxhm), Google.GData.Extensions.SimpleElement).Value <> HomeFax Then
-                            DirectCast(Cont.Phonenumbers(Ifxhm), Google.GData.Extensions.SimpleElement).Value = HomeFax
+                        If Cont.Phonenumbers(Ifxhm).Value <> HomeFax Then
+                            Cont.Phonenumbers(Ifxhm).Value = HomeFax
                             UPD = 1
                         End If
                     Else
@@ -1417,7 +1417,7 @@ Partial Public Class Form1
 
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
-                        If DirectCast(Cont.Phonenumbers(h), Google.GData.Extensions.LinkAttributesElement).Rel = "http://schemas.google.com/g/2005#home_fax" Then
+                        If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home_fax" Then
                             fxhm = True
                             Ifxhm = h
                             Exit For
@@ -1566,7 +1566,7 @@ Partial Public Class Form1
 
                         For z As Integer = NC.ContactEntry.Websites.Count - 1 To 0 Step -1
 
-                            If DirectCast(NC.ContactEntry.Websites(z), Google.GData.Extensions.LinkAttributesElement).Rel = "home-page" Then
+                            If NC.ContactEntry.Websites(z).Rel = "home-page" Then
                                 NC.ContactEntry.Websites.RemoveAt(z)
 
                             End If

@@ -243,7 +243,7 @@ Partial Public Class Form1
                         ' This walks backwards so that RemoveAt does not shift entries that have
                         ' not been checked yet. Websites with other rel values are kept.
                         For c As Integer = ec2.ContactEntry.Websites.Count - 1 To 0 Step -1
-                            If CType(ec2.ContactEntry.Websites(c), Google.GData.Extensions.LinkAttributesElement).Rel = "home-page" Then
+                            If ec2.ContactEntry.Websites(c).Rel = "home-page" Then
 
                                 ec2.ContactEntry.Websites.RemoveAt(c)
 
@@ -375,37 +375,37 @@ Partial Public Class Form1
                 End If
                 If MobileNumber <> "" And MobileNumber IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    ' The number text is held in the element's Value, which is set through the
-                    ' SimpleElement base type.
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = MobileNumber
+                    ' The number text is held in the element's Value, which the SimpleElement
+                    ' base type declares.
+                    _phone.Value = MobileNumber
                     _phone.Rel = "http://schemas.google.com/g/2005#mobile"
                     ec2.Phonenumbers.Add(_phone)
                     chg1 = 1
                 End If
                 If Home1Telephone <> "" And Home1Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Home1Telephone
+                    _phone.Value = Home1Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#home"
                     ec2.Phonenumbers.Add(_phone)
                     chg1 = 1
                 End If
                 If Home2Telephone <> "" And Home2Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Home2Telephone
+                    _phone.Value = Home2Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#home"
                     ec2.Phonenumbers.Add(_phone)
                     chg1 = 1
                 End If
                 If Business1Telephone <> "" And Business1Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Business1Telephone
+                    _phone.Value = Business1Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#work"
                     ec2.Phonenumbers.Add(_phone)
                     chg1 = 1
                 End If
                 If Business2Telephone <> "" And Business2Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Business2Telephone
+                    _phone.Value = Business2Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#work"
                     ec2.Phonenumbers.Add(_phone)
                     chg1 = 1
@@ -415,7 +415,7 @@ Partial Public Class Form1
                 ' the same kind.
                 If BusinessFax <> "" And BusinessFax IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = BusinessFax
+                    _phone.Value = BusinessFax
                     _phone.Rel = "http://schemas.google.com/g/2005#work_fax"
                     ec2.Phonenumbers.Add(_phone)
                     chg1 = 1
@@ -423,7 +423,7 @@ Partial Public Class Form1
 
                 If HomeFax <> "" And HomeFax IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = HomeFax
+                    _phone.Value = HomeFax
                     _phone.Rel = "http://schemas.google.com/g/2005#home_fax"
                     ec2.Phonenumbers.Add(_phone)
                     chg1 = 1
@@ -516,7 +516,7 @@ Partial Public Class Form1
 
                     If ec.ContactEntry.Websites.Count > 0 Then
                         For c As Integer = 0 To ec.ContactEntry.Websites.Count - 1
-                            If CType(ec.ContactEntry.Websites(c), Google.GData.Extensions.LinkAttributesElement).Rel = "home-page" Then
+                            If ec.ContactEntry.Websites(c).Rel = "home-page" Then
 
                                 ec.ContactEntry.Websites.RemoveAt(c)
 
@@ -636,28 +636,28 @@ Partial Public Class Form1
 
                 If MobileNumber <> "" And MobileNumber IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = MobileNumber
+                    _phone.Value = MobileNumber
                     _phone.Rel = "http://schemas.google.com/g/2005#mobile"
                     ec.Phonenumbers.Add(_phone)
                     ch = 1
                 End If
                 If Home1Telephone <> "" And Home1Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Home1Telephone
+                    _phone.Value = Home1Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#home"
                     ec.Phonenumbers.Add(_phone)
                     ch = 1
                 End If
                 If Home2Telephone <> "" And Home2Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Home2Telephone
+                    _phone.Value = Home2Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#home"
                     ec.Phonenumbers.Add(_phone)
                     ch = 1
                 End If
                 If Business1Telephone <> "" And Business1Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Business1Telephone
+                    _phone.Value = Business1Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#work"
                     ec.Phonenumbers.Add(_phone)
 
@@ -665,7 +665,7 @@ Partial Public Class Form1
                 End If
                 If Business2Telephone <> "" And Business2Telephone IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = Business2Telephone
+                    _phone.Value = Business2Telephone
                     _phone.Rel = "http://schemas.google.com/g/2005#work"
                     ec.Phonenumbers.Add(_phone)
 
@@ -673,14 +673,14 @@ Partial Public Class Form1
                 End If
                 If BusinessFax <> "" And BusinessFax IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = BusinessFax
+                    _phone.Value = BusinessFax
                     _phone.Rel = "http://schemas.google.com/g/2005#work_fax"
                     ec.Phonenumbers.Add(_phone)
                     ch = 1
                 End If
                 If HomeFax <> "" And HomeFax IsNot Nothing Then
                     Dim _phone As New Google.GData.Extensions.PhoneNumber()
-                    CType(_phone, Google.GData.Extensions.SimpleElement).Value = HomeFax
+                    _phone.Value = HomeFax
                     _phone.Rel = "http://schemas.google.com/g/2005#home_fax"
                     ec.Phonenumbers.Add(_phone)
                     ch = 1

@@ -60,12 +60,10 @@ Partial Public Class Form1
         Try
             ' If the held application object raises a COM error, a new Outlook instance replaces
             ' it and the namespace call is retried once. A second failure is not caught here.
-            myNameSpace = CType(app.GetNamespace("MAPI"), _
-            Outlook.NameSpace)
+            myNameSpace = app.GetNamespace("MAPI")
         Catch Excep As System.Runtime.InteropServices.COMException
             app = New Outlook.ApplicationClass
-            myNameSpace = CType(app.GetNamespace("MAPI"), _
-            Outlook.NameSpace)
+            myNameSpace = app.GetNamespace("MAPI")
         End Try
         found = False
         ' Any other selection must be "EntryID,StoreID", because the two parts are passed to
@@ -243,12 +241,10 @@ Partial Public Class Form1
         Dim found As Boolean
         Dim myNameSpace As Outlook.NameSpace
         Try
-            myNameSpace = CType(app.GetNamespace("MAPI"), _
-            Outlook.NameSpace)
+            myNameSpace = app.GetNamespace("MAPI")
         Catch Excep As System.Runtime.InteropServices.COMException
             app = New Outlook.ApplicationClass
-            myNameSpace = CType(app.GetNamespace("MAPI"), _
-            Outlook.NameSpace)
+            myNameSpace = app.GetNamespace("MAPI")
         End Try
         found = False
         If ComboBox2.Text = "All Contacts" Then
