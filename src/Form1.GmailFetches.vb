@@ -44,7 +44,7 @@ Partial Public Class Form1
                     ClearRow(contactRows, i)
                     contactRows(i, 0) = contactItem.Name.FullName
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
-                    Refresh2()
+                    RefreshProgress()
                     If contactItem.Emails.Count > 0 Then
                         contactRows(i, 1) = contactItem.Emails(0).Address
                     End If
@@ -226,7 +226,7 @@ Partial Public Class Form1
                     ClearRow(gmailIndexRows, i)
                     gmailIndexRows(i, 0) = contactItem.Name.FullName
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
-                    Refresh2()
+                    RefreshProgress()
                     ' gmailFullNames, gmailGivenNames, gmailAdditionalNames, gmailFamilyNames,
                     ' gmailFirstEmails to gmailThirdEmails and gmailCompanies copy the full, given,
                     ' additional and family names, up to three e-mails and the first organization

@@ -68,7 +68,7 @@ Partial Public Class Form1
 
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
 
-                    Refresh2()
+                    RefreshProgress()
                     gmailFullNames(i) = entry.Name.FullName
                     gmailGivenNames(i) = entry.Name.GivenName
                     gmailAdditionalNames(i) = entry.Name.AdditionalName
@@ -346,7 +346,7 @@ Partial Public Class Form1
 
                     Label4.Text = "Fetching Gmail Contact " & i.ToString & "/" & f.TotalResults.ToString
 
-                    Refresh2()
+                    RefreshProgress()
                     gmailFullNames(i) = entry.Name.FullName
                     gmailGivenNames(i) = entry.Name.GivenName
                     gmailAdditionalNames(i) = entry.Name.AdditionalName

@@ -69,7 +69,7 @@ Partial Public Class Form1
         CheckBox11.Checked = True
         CheckBox11.Checked = False
         LoadProxyInfo()
-        ChkSkt()
+        CheckStartupShortcut()
         If CheckBox1.Checked = True Then
             Timer1.Enabled = True
         Else

@@ -70,7 +70,7 @@ Partial Public Class Form1
                                 Label4.Text = "Fetching Outlook Contact " & x.ToString & "/" & Olcx.Count.ToString
                                 ' Repaints the form inside the loop so Label4 shows progress such
                                 ' as "Fetching Outlook Contact 3/40".
-                                Refresh2() 'the refresh is good to show the linecounter in label4 when fetching from outlook
+                                RefreshProgress() 'the refresh is good to show the linecounter in label4 when fetching from outlook
                                 contactRows(cnt_fix, 0) = Olc.FullName
                                 contactRows(cnt_fix, 27) = Olc.FirstName
                                 contactRows(cnt_fix, 28) = Olc.MiddleName
@@ -159,7 +159,7 @@ Partial Public Class Form1
                         If TypeOf Olcx.Item(x) Is Outlook.ContactItem Then 'only writing the code for contacts
                             Olc = TryCast(Olcx.Item(x), Outlook.ContactItem)
                             Label4.Text = "Fetching Outlook Contact " & x.ToString & "/" & Olcx.Count.ToString
-                            Refresh2()
+                            RefreshProgress()
                             Try ' Check Again for Item
                                 If Not Olc Is Nothing Then
                                     cnt_fix = cnt_fix + 1
@@ -270,9 +270,9 @@ Partial Public Class Form1
         End If
 
         Try
-            ' CheckCn looks up an existing entry from first, middle and last name. Oli is Nothing
-            ' when none is found.
-            Oli = CheckCn(first, middle, last, myns)
+            ' FindOutlookContact looks up an existing entry from first, middle and last name. Oli is
+            ' Nothing when none is found.
+            Oli = FindOutlookContact(first, middle, last, myns)
             If Not Oli Is Nothing Then ' Check Again for Item
                 already_there = True
                 Oli.Title = pref

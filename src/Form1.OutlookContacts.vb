@@ -67,7 +67,7 @@ Partial Public Class Form1
                                 ' contact goes into the following row.
                                 i3 = i3 + 1
                                 Label4.Text = "Fetching Outlook Contact " + ContKtr.ToString + "/" + MyFolder.Items.Count.ToString
-                                Refresh2()
+                                RefreshProgress()
                                 ' lastfieldname is set after each read succeeds. On a COM error it
                                 ' names the last field that was read, so the next field in this
                                 ' order is the one that failed.
@@ -237,7 +237,7 @@ Partial Public Class Form1
                             ' Here the label is updated before the Nothing check, which is
                             ' different from the single-folder path.
                             Label4.Text = "Fetching Outlook Contact " + ContKtr.ToString + "/" + MyFolder.Items.Count.ToString
-                            Refresh2()
+                            RefreshProgress()
                             Try
                                 If Not ContactItem Is Nothing Then
                                     ' The field order and the lastfieldname markers below follow

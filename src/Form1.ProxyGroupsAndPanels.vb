@@ -475,7 +475,7 @@ Partial Public Class Form1
 
 
             Label4.Text = "Fetching outlook Categories"
-            Refresh2()
+            RefreshProgress()
             GetOutlookCategories()
             If savedCategory IsNot Nothing Then
                 If ComboBox3.Items.IndexOf(savedCategory) > 0 Then
@@ -488,7 +488,7 @@ Partial Public Class Form1
         If CheckBox2.Checked Then
 
             Label4.Text = "Fetching Google Groups"
-            Refresh2()
+            RefreshProgress()
             GetGroups()
 
             If savedGroup IsNot Nothing Then

@@ -50,7 +50,7 @@ Partial Public Class Form1
     ''' passed as Nothing only matches an entry whose part is also Nothing. Returns Nothing when no
     ''' entry matches.
     ''' </summary>
-    Public Function CheckCn(ByVal first As String, ByVal middle As String, ByVal last As String, ByVal ns As Outlook.NameSpace) As Outlook.ContactItem
+    Public Function FindOutlookContact(ByVal first As String, ByVal middle As String, ByVal last As String, ByVal ns As Outlook.NameSpace) As Outlook.ContactItem
 
         Dim ev As Boolean
         Dim rec1 As Boolean
@@ -693,7 +693,7 @@ Partial Public Class Form1
                 Else
                     Label4.Text = "Select a Gmail group to sync or Deselect Gmail Groups checkbox ..."
 
-                    Refresh2()
+                    RefreshProgress()
 
                     Exit Sub
 
@@ -706,7 +706,7 @@ Partial Public Class Form1
                 Else
                     Label4.Text = "Select a Outlook Category to sync or Deselect Outlook Categories checkbox ..."
 
-                    Refresh2()
+                    RefreshProgress()
                     Exit Sub
 
                 End If
@@ -893,7 +893,8 @@ Partial Public Class Form1
         Shell = CreateObject("WScript.Shell")
         ' The ShortCutPath argument is always replaced here, so the value passed in has no effect.
         ShortCutPath = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
-        ' The file name must match the "Contacts Sync.lnk" checked by Remove_shortcut and ChkSkt.
+        ' The file name must match the "Contacts Sync.lnk" checked by Remove_shortcut and
+        ' CheckStartupShortcut.
         Shotcut = Shell.CreateShortcut(ShortCutPath & "\" & ShortCutname & ".lnk")
         Shotcut.TargetPath = TargetPath
         Shotcut.WorkingDirectory = WorkPath
@@ -917,7 +918,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Public Sub ChkSkt()
+    Public Sub CheckStartupShortcut()
         If System.IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Startup) & "\Contacts Sync.lnk") = True Then
             Button7.Text = "Remove from Startup"
             Button7.Update()
@@ -932,7 +933,7 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' The button caption is the only startup state, so these captions must match the ones set in
-    ''' Create_ShortCut, Remove_shortcut and ChkSkt.
+    ''' Create_ShortCut, Remove_shortcut and CheckStartupShortcut.
     ''' </summary>
     Private Sub Button7_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         If Button7.Text = "Add to Startup" Then

@@ -118,7 +118,7 @@ Partial Public Class Form1
             syncResult = syncResult & msg
             Label4.Text = syncResult
         Finally
-            Refresh2()
+            RefreshProgress()
             StopAnimation()
             Button6.Enabled = True
         End Try
@@ -147,7 +147,7 @@ Partial Public Class Form1
         End If
 
         Label4.Text = "Fetching contacts ..."
-        Refresh2()
+        RefreshProgress()
         ClearArray1()
         If RadioButton1.Checked Then
             Try
@@ -187,7 +187,7 @@ Partial Public Class Form1
         Dim n As Integer = cnt
         For i = 1 To n
             Label4.Text = "Synchronizing contact " & i & "/" & n
-            Refresh2()
+            RefreshProgress()
             Dim r(36) As String
             For c = 0 To 36
                 r(c) = contactRows(i, c)
@@ -218,7 +218,7 @@ Partial Public Class Form1
         ' A batch request takes at most 100 entries.
         For k = 0 To newGmailContacts.Count - 1 Step 100
             Label4.Text = "Adding new contacts to Gmail ..."
-            Refresh2()
+            RefreshProgress()
             For Each c As Contact In cr.Batch(newGmailContacts.GetRange(k, Math.Min(100, newGmailContacts.Count - k)), f, GDataBatchOperationType.insert).Entries
                 If c.BatchData.Status.Code = 201 Then
                     cnt_run = cnt_run + 1

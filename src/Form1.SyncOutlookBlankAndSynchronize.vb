@@ -397,16 +397,16 @@ Partial Public Class Form1
             ComboBox1.Enabled = True
             ComboBox1.SelectedIndex = savedFolderIndex
             Label4.Text = syncResult
-            Refresh2()
+            RefreshProgress()
         End If
         Label4.Text = syncResult
-        Refresh2()
+        RefreshProgress()
     End Sub
     ''' <summary>
     ''' Pushes pending repaints and messages so the label and tray balloon show progress during a
     ''' long sync. Errors from showing the balloon are ignored.
     ''' </summary>
-    Sub Refresh2()
+    Sub RefreshProgress()
         Me.Refresh()
         Me.Update()
         ' Pending input is processed here, so clicks queued during a sync are handled at this
