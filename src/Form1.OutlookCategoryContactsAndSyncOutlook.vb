@@ -27,7 +27,7 @@ Partial Public Class Form1
         x = 1
         Dim cnt_fix As Integer
         Dim Olc As Outlook.ContactItem 'declaring variable for the contact details
-        Dim cosa As String() = New String(2) {} 'get the array for all the conactitems
+        Dim folderIds As String() = New String(2) {}
         Dim Oufold As Outlook.MAPIFolder 'folder variable
 
         'I realy was working 2 days to figure out how to properly change this syntax to avoid syncing unecessary contacts (contacts with no categories or categories not present in the combobox3 list)
@@ -42,10 +42,10 @@ Partial Public Class Form1
             myns = app.GetNamespace("MAPI")
         End Try
         If ComboBox1.Text <> "All Contacts" Then
-            cosa = ComboBox2.Text.Split(",")
+            folderIds = ComboBox2.Text.Split(",")
             ' ComboBox2 holds "EntryID,StoreID" pairs, and GetFolderFromID takes them in that
-            ' order. A value without a comma makes cosa(1) go out of range.
-            Oufold = myns.GetFolderFromID(cosa(0), cosa(1))
+            ' order. A value without a comma makes folderIds(1) go out of range.
+            Oufold = myns.GetFolderFromID(folderIds(0), folderIds(1))
 
             'clear the array before beginning to read any categories
             ClearArray()
@@ -146,8 +146,8 @@ Partial Public Class Form1
             ' Starts at index 1, so entry 0 of ComboBox2 is not read. Every later folder is read
             ' with the same category filter.
             For c = 1 To ComboBox2.Items.Count - 1
-                cosa = ComboBox2.Items(c).ToString.Split(",")
-                Oufold = myns.GetFolderFromID(cosa(0), cosa(1))
+                folderIds = ComboBox2.Items(c).ToString.Split(",")
+                Oufold = myns.GetFolderFromID(folderIds(0), folderIds(1))
                 Dim Olcx As Outlook.Items
                 Try
                     Olcx = Oufold.Items.Restrict("[Categories] = '" & Replace(ComboBox3.SelectedItem.ToString, "'", "''") & "'") 'restrict only to categories specified
@@ -244,7 +244,7 @@ Partial Public Class Form1
         Dim Oli As Outlook.ContactItem
         Dim default_folder As Outlook.MAPIFolder
         Dim already_there As Boolean
-        Dim cosa As String() = New String(2) {}
+        Dim folderIds As String() = New String(2) {}
         Dim Oufold As Outlook.MAPIFolder
         Dim myns As Outlook.NameSpace  'variable containing the outlook namespace
 
@@ -265,8 +265,8 @@ Partial Public Class Form1
         If ComboBox1.Text = "All Contacts" Then
             Oufold = myns.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderContacts)
         Else
-            cosa = ComboBox2.Text.Split(",")
-            Oufold = myns.GetFolderFromID(cosa(0), cosa(1))
+            folderIds = ComboBox2.Text.Split(",")
+            Oufold = myns.GetFolderFromID(folderIds(0), folderIds(1))
         End If
 
         Try

@@ -358,11 +358,11 @@ Partial Public Class Form1
     Function FindGrp(ByVal href As String) As String
 
         Dim res As String = ""
-        Dim cnt As Integer = -1
+        Dim index As Integer = -1
 
-        cnt = Array.IndexOf(groupSelfUris, href)
-        If cnt > -1 Then
-            res = groupTitles(cnt)
+        index = Array.IndexOf(groupSelfUris, href)
+        If index > -1 Then
+            res = groupTitles(index)
 
         End If
         Return res

@@ -434,25 +434,24 @@ Partial Public Class Form1
         ' assigned before that point is kept.
         Try
             If System.IO.File.Exists(Application.UserAppDataPath & "\\SchedInfo.xml") Then
-                Dim OutFoldr() As String
-                Dim OutFoldr2() As String
+                Dim folderNames() As String
+                Dim folderIds() As String
 
-                Dim Sync_Interval As String
+                Dim enableSchedule As String
                 Dim xmlobj As New XmlDocument()
                 Dim xmlnodinflst As XmlNodeList
-                Dim binksyncs As String
-                Dim vlsn As String
+                Dim interval As String
+                Dim googleGrps As String
                 Dim filas As String
-                Dim doxas As String
-                Dim ouc2 As String
-                Dim gog2 As String
+                Dim outlookCateg As String
+                Dim folderNamesText As String
+                Dim folderIdsText As String
                 xmlobj.Load(Application.UserAppDataPath & "\\SchedInfo.xml")
                 xmlnodinflst = xmlobj.GetElementsByTagName("Schedinfo")
 
-                ' Child 0 is EnableSchedule and child 1 is Interval, so Sync_Interval holds the
-                ' on/off flag and binksyncs holds the interval text.
-                Sync_Interval = xmlnodinflst(0).ChildNodes(0).InnerText
-                binksyncs = xmlnodinflst(0).ChildNodes(1).InnerText
+                ' Child 0 is EnableSchedule, the on/off flag, and child 1 is Interval.
+                enableSchedule = xmlnodinflst(0).ChildNodes(0).InnerText
+                interval = xmlnodinflst(0).ChildNodes(1).InnerText
                 savedSyncType = xmlnodinflst(0).ChildNodes(2).InnerText
                 savedFolder = xmlnodinflst(0).ChildNodes(3).InnerText
                 savedFolderId = xmlnodinflst(0).ChildNodes(4).InnerText
@@ -461,8 +460,8 @@ Partial Public Class Form1
                 savedFolder2 = xmlnodinflst(0).ChildNodes(11).InnerText
                 savedFolderId2 = xmlnodinflst(0).ChildNodes(12).InnerText
 
-                Dim ts1 As String
-                ts1 = ""
+                Dim scheduleText As String
+                scheduleText = ""
 
                 If savedSyncType = "ContactsToGmail" Then
                     RadioButton1.Checked = True
@@ -473,21 +472,21 @@ Partial Public Class Form1
 
                 ' Boolean.ToString wrote "True", so any other text, including an empty one, counts
                 ' as off.
-                If Sync_Interval = "True" Then
+                If enableSchedule = "True" Then
                     CheckBox1.Checked = True
                     If savedSyncType = "ContactsToGmail" Then
 
-                        ts1 = "Synchronize Outlook Contacts to Gmail" & vbCr
+                        scheduleText = "Synchronize Outlook Contacts to Gmail" & vbCr
                         RadioButton1.Checked = True
                     ElseIf savedSyncType = "GmailToContacts" Then
 
-                        ts1 = "Synchronize Gmail Contacts to Outlook" & vbCr
+                        scheduleText = "Synchronize Gmail Contacts to Outlook" & vbCr
 
                         RadioButton2.Checked = True
 
                     End If
-                    ts1 = ts1 & savedFolder
-                    Label12.Text = ts1
+                    scheduleText = scheduleText & savedFolder
+                    Label12.Text = scheduleText
                 Else
                     CheckBox1.Checked = False
                     Label12.Text = ""
@@ -506,62 +505,62 @@ Partial Public Class Form1
                 Else
                     TextBox3.Enabled = False
                 End If
-                TextBox3.Text = binksyncs
+                TextBox3.Text = interval
 
 
                 If CheckBox1.Checked Then
                     Timer1.Enabled = True
                     ' The countdown starts at the interval as hours, e.g. an interval of "2" shows
                     ' "2:00". Timer1_Tick and ChangeTime then count it down.
-                    Label11.Text = binksyncs & ":00"
+                    Label11.Text = interval & ":00"
                 Else
                     Timer1.Enabled = False
                     Label11.Text = ""
                 End If
 
-                ouc2 = xmlnodinflst(0).ChildNodes(13).InnerText
+                folderNamesText = xmlnodinflst(0).ChildNodes(13).InnerText
 
                 ' Split with CompareMethod.Text matches "<br/>" case-insensitively. An empty saved
                 ' list gives a one-element array holding "", so the combo gets one empty item.
-                OutFoldr = Split(ouc2, "<br/>", -1, CompareMethod.Text)
+                folderNames = Split(folderNamesText, "<br/>", -1, CompareMethod.Text)
 
-                gog2 = xmlnodinflst(0).ChildNodes(14).InnerText
-                OutFoldr2 = Split(gog2, "<br/>", -1, CompareMethod.Text)
-                Dim rekts As String
-                Dim rekts1 As String
+                folderIdsText = xmlnodinflst(0).ChildNodes(14).InnerText
+                folderIds = Split(folderIdsText, "<br/>", -1, CompareMethod.Text)
+                Dim folderName As String
+                Dim folderId As String
                 ComboBox1.Items.Clear()
 
-                For Each rekts In OutFoldr
-                    ComboBox1.Items.Add(rekts)
+                For Each folderName In folderNames
+                    ComboBox1.Items.Add(folderName)
 
                 Next
                 ComboBox2.Items.Clear()
-                For Each rekts1 In OutFoldr2
+                For Each folderId In folderIds
 
-                    ComboBox2.Items.Add(rekts1)
+                    ComboBox2.Items.Add(folderId)
                 Next
 
 
-                Dim ouc4 As String
-                Dim gog4 As String
-                ouc4 = xmlnodinflst(0).ChildNodes(15).InnerText
-                gog4 = xmlnodinflst(0).ChildNodes(16).InnerText
-                OutFoldr = Split(ouc4, "<br/>", -1, CompareMethod.Text)
-                OutFoldr2 = Split(gog4, "<br/>", -1, CompareMethod.Text)
+                Dim folderNamesText2 As String
+                Dim folderIdsText2 As String
+                folderNamesText2 = xmlnodinflst(0).ChildNodes(15).InnerText
+                folderIdsText2 = xmlnodinflst(0).ChildNodes(16).InnerText
+                folderNames = Split(folderNamesText2, "<br/>", -1, CompareMethod.Text)
+                folderIds = Split(folderIdsText2, "<br/>", -1, CompareMethod.Text)
 
-                Dim rekts4 As String
-                Dim rekts5 As String
+                Dim folderName2 As String
+                Dim folderId2 As String
                 ComboBox5.Items.Clear()
 
 
-                For Each rekts4 In OutFoldr
-                    ComboBox5.Items.Add(rekts4)
+                For Each folderName2 In folderNames
+                    ComboBox5.Items.Add(folderName2)
 
                 Next
                 ComboBox6.Items.Clear()
-                For Each rekts5 In OutFoldr2
+                For Each folderId2 In folderIds
 
-                    ComboBox6.Items.Add(rekts5)
+                    ComboBox6.Items.Add(folderId2)
                 Next
 
                 ' Child 17 is ClientSecret and child 18 is Clientid, matching the save order.
@@ -571,8 +570,8 @@ Partial Public Class Form1
                 TextBox14.Text = savedClientSecret
 
 
-                doxas = xmlnodinflst(0).ChildNodes(6).InnerText
-                vlsn = xmlnodinflst(0).ChildNodes(7).InnerText
+                outlookCateg = xmlnodinflst(0).ChildNodes(6).InnerText
+                googleGrps = xmlnodinflst(0).ChildNodes(7).InnerText
                 ' filas is reused here for child 8 (Filas), after its earlier use for child 5.
                 filas = xmlnodinflst(0).ChildNodes(8).InnerText
 
@@ -580,13 +579,13 @@ Partial Public Class Form1
                 savedCategory = xmlnodinflst(0).ChildNodes(10).InnerText
 
 
-                If doxas = "True" Then
+                If outlookCateg = "True" Then
 
                     CheckBox5.Checked = True
                 Else
                     CheckBox5.Checked = False
                 End If
-                If vlsn = "True" Then
+                If googleGrps = "True" Then
 
                     CheckBox2.Checked = True
                 Else
