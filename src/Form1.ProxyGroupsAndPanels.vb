@@ -206,9 +206,7 @@ Partial Public Class Form1
         Try
             If CheckBox11.Checked = True Then
                 If CheckBox7.Checked Then
-                    Dim pd As New WebProxy
-                    pd = WebProxy.GetDefaultProxy
-                    cr.Proxy = pd
+                    cr.Proxy = WebProxy.GetDefaultProxy
 
                 Else
 
