@@ -89,7 +89,7 @@ Partial Public Class Form1
         ' compares against.
         Dim usp As XmlText = xrDox.CreateTextNode(CheckBox6.Checked)
         Dim usrv As XmlText = xrDox.CreateTextNode(TextBox6.Text)
-        Dim pwd As XmlText = xrDox.CreateTextNode(TextBox4.Text)
+        Dim pxy_pwd As XmlText = xrDox.CreateTextNode(TextBox4.Text)
         Dim pxy As XmlText = xrDox.CreateTextNode(CheckBox7.Checked)
         Dim spx As XmlText = xrDox.CreateTextNode(CheckBox11.Checked)
 
@@ -104,7 +104,7 @@ Partial Public Class Form1
         Proxyinfo.AppendChild(UN_v)
         UN_v.AppendChild(usrv)
         Proxyinfo.AppendChild(PW_d)
-        PW_d.AppendChild(pwd)
+        PW_d.AppendChild(pxy_pwd)
         UN_v.AppendChild(usrv)
         Proxyinfo.AppendChild(DF_p)
         DF_p.AppendChild(pxy)
@@ -126,9 +126,9 @@ Partial Public Class Form1
             Dim use_pxy As String
             Dim pxy_dft As String
             Dim pxy_host As String
-            Dim pwd As String
-            Dim usr As String
-            Dim spxa As String
+            Dim pxy_pwd As String
+            Dim pxy_usr As String
+            Dim pxy_enable As String
             Dim xDoxs As New XmlDocument
 
             xDoxs.Load(Application.UserAppDataPath + "\\" + "ProxyInfo.xml")
@@ -138,10 +138,10 @@ Partial Public Class Form1
             ' with fewer than six, maps the wrong values or throws.
             pxy_host = xsp(0).ChildNodes(0).InnerText
             use_pxy = xsp(0).ChildNodes(1).InnerText
-            usr = xsp(0).ChildNodes(2).InnerText
-            pwd = xsp(0).ChildNodes(3).InnerText
+            pxy_usr = xsp(0).ChildNodes(2).InnerText
+            pxy_pwd = xsp(0).ChildNodes(3).InnerText
             pxy_dft = xsp(0).ChildNodes(4).InnerText
-            spxa = xsp(0).ChildNodes(5).InnerText
+            pxy_enable = xsp(0).ChildNodes(5).InnerText
 
 
             TextBox5.Text = pxy_host
@@ -155,7 +155,7 @@ Partial Public Class Form1
             End If
 
 
-            If spxa = "True" Then
+            If pxy_enable = "True" Then
                 CheckBox11.Checked = True
             Else
                 CheckBox11.Checked = False
@@ -167,8 +167,8 @@ Partial Public Class Form1
             Else
                 CheckBox7.Checked = False
             End If
-            TextBox6.Text = usr
-            TextBox4.Text = pwd
+            TextBox6.Text = pxy_usr
+            TextBox4.Text = pxy_pwd
 
             ' Each Checked assignment above can fire its change handler on its own, so the panels
             ' may be left half updated. This block applies the whole rule again once all three
