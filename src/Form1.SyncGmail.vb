@@ -1153,12 +1153,12 @@ Partial Public Class Form1
                 If Home2Telephone <> "" And Home2Telephone IsNot Nothing Then
                     Dim tlh1 As Boolean = False
                     Dim Itlh1 As Integer
-                        Dim cnt As Integer = 0
+                        Dim relCount As Integer = 0
                         For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
                         If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home" Then
-                            cnt = cnt + 1
-                            If cnt = 2 Then
+                            relCount = relCount + 1
+                            If relCount = 2 Then
                                 tlh1 = True
                                 Itlh1 = h
                                 Exit For
@@ -1189,12 +1189,12 @@ Partial Public Class Form1
                         'Home 2 Telephone Not Assign
                         Dim tlh1 As Boolean = False
                     Dim Itlh1 As Integer
-                        Dim cnt As Integer = 0
+                        Dim relCount As Integer = 0
                         For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
                         If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#home" Then
-                            cnt = cnt + 1
-                            If cnt = 2 Then
+                            relCount = relCount + 1
+                            If relCount = 2 Then
                                 tlh1 = True
                                 Itlh1 = h
                                 Exit For
@@ -1272,12 +1272,12 @@ Partial Public Class Form1
                     Dim tlw2 As Boolean = False
                     Dim Itlw2 As Integer
 
-                    Dim cnt As Integer = 0
+                    Dim relCount As Integer = 0
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
                         If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work" Then
-                            cnt = cnt + 1
-                            If cnt = 2 Then
+                            relCount = relCount + 1
+                            If relCount = 2 Then
                                 tlw2 = True
                                 Itlw2 = h
                                 Exit For
@@ -1307,12 +1307,12 @@ Partial Public Class Form1
                         Dim tlw2 As Boolean = False
                     Dim Itlw2 As Integer
 
-                    Dim cnt As Integer = 0
+                    Dim relCount As Integer = 0
                     For h As Integer = 0 To Cont.Phonenumbers.Count - 1
 
                         If Cont.Phonenumbers(h).Rel = "http://schemas.google.com/g/2005#work" Then
-                            cnt = cnt + 1
-                            If cnt = 2 Then
+                            relCount = relCount + 1
+                            If relCount = 2 Then
                                 tlw2 = True
                                 Itlw2 = h
                                 Exit For

@@ -70,16 +70,16 @@ Partial Public Class Form1
             End Try
             ' Subfolders are scanned even when the parent is not a contacts folder or its check
             ' threw.
-            For Each f As Outlook.MAPIFolder In fd.Folders
+            For Each subfolder As Outlook.MAPIFolder In fd.Folders
                 Try
 
-                    If f.DefaultItemType = Outlook.OlItemType.olContactItem Then
+                    If subfolder.DefaultItemType = Outlook.OlItemType.olContactItem Then
 
-                        cdv1.Items.Add(f.EntryID & "," & f.StoreID)
-                        cdv.Items.Add(f.Name & " in " & fd.Name)
+                        cdv1.Items.Add(subfolder.EntryID & "," & subfolder.StoreID)
+                        cdv.Items.Add(subfolder.Name & " in " & fd.Name)
 
                         fw = cdv.CreateGraphics()
-                        size = fw.MeasureString(f.Name & " in " & fd.Name, cdv.Font)
+                        size = fw.MeasureString(subfolder.Name & " in " & fd.Name, cdv.Font)
                         fw.Dispose()
                         ' Subfolder entries get 10 pixels of padding, e.g. a measured 143.6
                         ' becomes 153.6, stored as 154.
@@ -90,10 +90,10 @@ Partial Public Class Form1
                     End If
                 Catch ex As System.Runtime.InteropServices.COMException
                     MessageBox.Show("Use Browse Folder.Cant Fetch Default Folders")
-                    WriteErrorLog("Error Fetching Folder : " & f.Name & " " & ex.Message)
+                    WriteErrorLog("Error Fetching Folder : " & subfolder.Name & " " & ex.Message)
                 Catch exx As System.SystemException
                     MessageBox.Show("Use Browse Folder.Cant Fetch Default Folders")
-                    WriteErrorLog("Error Fetching Folder : " & f.Name & " " & exx.Message)
+                    WriteErrorLog("Error Fetching Folder : " & subfolder.Name & " " & exx.Message)
                 End Try
             Next
         Next
