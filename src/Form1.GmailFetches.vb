@@ -35,7 +35,7 @@ Partial Public Class Form1
             ' Rows start at 1 and row 0 is left empty; cnt ends as the last row filled, so 250
             ' contacts read without error leave cnt = 250.
             Dim i As Integer = 1
-            ClearArray()
+            ClearContactRows()
             cnt = 0
             ' A contact that throws is logged and skipped without ending the loop, and it does not
             ' take a row.
@@ -193,7 +193,7 @@ Partial Public Class Form1
     ''' and gmailContacts for the group picked in ComboBox4. It also reads profile, birthday,
     ''' anniversary, company, spouse and car fields.
     ''' </summary>
-    Public Sub GetAllGmailContacts1Grp()
+    Public Sub GetAllGmailContactsToIndexGrp()
         Try
             Rs = Nothing
             cr = Nothing

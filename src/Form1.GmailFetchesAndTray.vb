@@ -311,7 +311,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Public Sub GetAllGmailContacts1()
+    Public Sub GetAllGmailContactsToIndex()
 
 
 
@@ -609,7 +609,7 @@ Partial Public Class Form1
         Me.Show()
         Me.WindowState = FormWindowState.Normal
     End Sub
-    Public Sub ClearArray()
+    Public Sub ClearContactRows()
 
         ' Assumes at least 10000 rows and 43 columns, and resets them all.
         For i As Integer = 0 To 9999
@@ -622,7 +622,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Public Sub ClearArray1()
+    Public Sub ClearIndexes()
 
         For i As Integer = 0 To 9999
 

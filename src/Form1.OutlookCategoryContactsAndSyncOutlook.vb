@@ -48,7 +48,7 @@ Partial Public Class Form1
             Oufold = myns.GetFolderFromID(folderIds(0), folderIds(1))
 
             'clear the array before beginning to read any categories
-            ClearArray()
+            ClearContactRows()
             cnt = 0
             Dim Olcx As Outlook.Items
             Try
@@ -141,7 +141,7 @@ Partial Public Class Form1
             ' cnt_fix is not reset per folder, so rows from all folders go into one table. For
             ' example, 3 contacts in the first folder and 2 in the next fill rows 1 to 5.
             cnt_fix = 0
-            ClearArray()
+            ClearContactRows()
             cnt = 0
             ' Starts at index 1, so entry 0 of ComboBox2 is not read. Every later folder is read
             ' with the same category filter.

@@ -51,7 +51,7 @@ Partial Public Class Form1
             ' caught in this method.
             folderIds = ComboBox2.Text.Split(",")
             MyFolder = myNameSpace.GetFolderFromID(folderIds(0), folderIds(1))
-            ClearArray()
+            ClearContactRows()
             cnt = 0
 
             ' Outlook Items collections are 1-based, so the loop runs from 1 to Count inclusive.
@@ -220,7 +220,7 @@ Partial Public Class Form1
             ' from one folder to the next. For example, 3 contacts in the first folder and 2 in
             ' the second fill rows 1-5.
             i3 = 0
-            ClearArray()
+            ClearContactRows()
             cnt = 0
             ' Item 0 of ComboBox2 is skipped. Only items 1 onward are read as folder ID pairs.
             For p = 1 To ComboBox2.Items.Count - 1

@@ -148,13 +148,13 @@ Partial Public Class Form1
 
         Label4.Text = "Fetching contacts ..."
         RefreshProgress()
-        ClearArray1()
+        ClearIndexes()
         If RadioButton1.Checked Then
             Try
                 If CheckBox2.Checked Then
-                    GetAllGmailContacts1Grp()
+                    GetAllGmailContactsToIndexGrp()
                 Else
-                    GetAllGmailContacts1()
+                    GetAllGmailContactsToIndex()
                 End If
             Catch ex As System.NullReferenceException
                 gmailFetchFailed = True
@@ -162,7 +162,7 @@ Partial Public Class Form1
             If gmailFetchFailed Or f Is Nothing Then
                 Return "Cant fetch Gmail contacts. Check Firewall and Proxy settings. "
             End If
-            ClearArray()
+            ClearContactRows()
             cnt = 0
             If CheckBox5.Checked Then
                 GetAllOutlookContactsGroup()
@@ -170,11 +170,11 @@ Partial Public Class Form1
                 GetAllOutlookContacts()
             End If
         Else
-            ClearArray()
+            ClearContactRows()
             cnt = 0
             GetAllOutlookContacts()
             If CheckBox2.Checked Then
-                ClearArray()
+                ClearContactRows()
                 GetAllGmailContactsGrp()
             Else
                 GetAllGmailContacts()
