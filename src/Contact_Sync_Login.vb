@@ -1,7 +1,7 @@
 Public Class Contact_Sync_Login
     Public gcode As String = "" 'contains authorisation code
     Dim btn3 As HtmlElement
-    Public psc As Integer = 1
+    Public signInClicks As Integer = 1
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         If Me.WebBrowser1.Document Is Nothing = False Then
@@ -83,10 +83,10 @@ Public Class Contact_Sync_Login
             btn.InvokeMember("click")
 
 
-            psc = psc + 1
-            ' psc starts at 1, so the window is disposed on the fifth load that shows a sign-in
-            ' button.
-            If psc > 5 Then
+            signInClicks = signInClicks + 1
+            ' signInClicks starts at 1, so the window is disposed on the fifth load that shows a
+            ' sign-in button.
+            If signInClicks > 5 Then
 
                 Me.Dispose()
             End If

@@ -53,83 +53,83 @@ Partial Public Class Form1
     Public Function FindOutlookContact(ByVal first As String, ByVal middle As String, ByVal last As String, ByVal ns As Outlook.NameSpace) As Outlook.ContactItem
 
         Dim ev As Boolean
-        Dim rec1 As Boolean
-        Dim rec2 As Boolean
-        Dim rec3 As Boolean
-        Dim srnk As Integer
-        Dim rnk As Integer
+        Dim hasFirst As Boolean
+        Dim hasMiddle As Boolean
+        Dim hasLast As Boolean
+        Dim searchStart As Integer
+        Dim hit As Integer
         Dim res As Outlook.ContactItem
 
 
-        srnk = 0
-        rec1 = Not first Is Nothing
-        rec2 = Not middle Is Nothing
-        rec3 = Not last Is Nothing
-        srnk = 0
+        searchStart = 0
+        hasFirst = Not first Is Nothing
+        hasMiddle = Not middle Is Nothing
+        hasLast = Not last Is Nothing
+        searchStart = 0
         ev = False
 
 
 
-        ' Every rejected candidate sets srnk to rnk + 1, so the search start only moves forward
-        ' and the loop ends once IndexOf returns -1.
+        ' Every rejected candidate sets searchStart to hit + 1, so the search start only moves
+        ' forward and the loop ends once IndexOf returns -1.
         While True
-            If rec1 = True Then
+            If hasFirst = True Then
                 ' The first name is the search key whenever it is given. Middle and last are then
                 ' checked on the entry found.
-                rnk = Array.IndexOf(outlookFirstNames, first, srnk)
-                If rnk > -1 Then
-                    If rec2 = True Then
-                        If outlookMiddleNames(rnk) = middle Then
-                            If rec3 = True Then
-                                If outlookLastNames(rnk) = last Then
+                hit = Array.IndexOf(outlookFirstNames, first, searchStart)
+                If hit > -1 Then
+                    If hasMiddle = True Then
+                        If outlookMiddleNames(hit) = middle Then
+                            If hasLast = True Then
+                                If outlookLastNames(hit) = last Then
                                     ev = True
-                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(hit))
                                     Exit While
                                 Else
-                                    srnk = rnk + 1
+                                    searchStart = hit + 1
                                     Continue While
                                 End If
                             Else
                                 ' No last name was given, so the candidate must have no last name
                                 ' either.
-                                If outlookLastNames(rnk) Is Nothing Then
+                                If outlookLastNames(hit) Is Nothing Then
                                     ev = True
-                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(hit))
                                     Exit While
                                 Else
-                                    srnk = rnk + 1
+                                    searchStart = hit + 1
                                     Continue While
                                 End If
                             End If
                         Else
-                            srnk = rnk + 1
+                            searchStart = hit + 1
                             Continue While
                         End If
                     Else
                         ' No middle name was given, so only entries without one can match.
-                        If outlookMiddleNames(rnk) Is Nothing Then
-                            If rec3 = True Then
-                                If outlookLastNames(rnk) = last Then
+                        If outlookMiddleNames(hit) Is Nothing Then
+                            If hasLast = True Then
+                                If outlookLastNames(hit) = last Then
                                     ev = True
-                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(hit))
                                     Exit While
                                 Else
-                                    srnk = rnk + 1
+                                    searchStart = hit + 1
                                     Continue While
                                 End If
                             Else
-                                If outlookLastNames(rnk) Is Nothing Then
+                                If outlookLastNames(hit) Is Nothing Then
                                     ev = True
-                                    res = ns.GetItemFromID(outlookEntryIds(rnk))
+                                    res = ns.GetItemFromID(outlookEntryIds(hit))
                                     Exit While
                                 Else
-                                    srnk = rnk + 1
+                                    searchStart = hit + 1
                                     Continue While
                                 End If
 
                             End If
                         Else
-                            srnk = rnk + 1
+                            searchStart = hit + 1
                             Continue While
 
                         End If
@@ -139,34 +139,34 @@ Partial Public Class Form1
                     Exit While
 
                 End If
-            ElseIf rec2 = True Then
+            ElseIf hasMiddle = True Then
                 ' The middle name is the key only when there is no first name, and the candidate
                 ' must also lack a first name.
-                rnk = Array.IndexOf(outlookMiddleNames, middle, srnk)
-                If rnk > -1 Then
-                    If outlookFirstNames(rnk) Is Nothing Then
-                        If rec3 = True Then
-                            If outlookLastNames(rnk) = last Then
+                hit = Array.IndexOf(outlookMiddleNames, middle, searchStart)
+                If hit > -1 Then
+                    If outlookFirstNames(hit) Is Nothing Then
+                        If hasLast = True Then
+                            If outlookLastNames(hit) = last Then
                                 ev = True
-                                res = ns.GetItemFromID(outlookEntryIds(rnk))
+                                res = ns.GetItemFromID(outlookEntryIds(hit))
                                 Exit While
                             Else
-                                srnk = rnk + 1
+                                searchStart = hit + 1
                                 Continue While
                             End If
                         Else
-                            If outlookLastNames(rnk) Is Nothing Then
+                            If outlookLastNames(hit) Is Nothing Then
                                 ev = True
-                                res = ns.GetItemFromID(outlookEntryIds(rnk))
+                                res = ns.GetItemFromID(outlookEntryIds(hit))
                                 Exit While
                             Else
-                                srnk = rnk + 1
+                                searchStart = hit + 1
                                 Continue While
                             End If
                         End If
                         Exit While
                     Else
-                        srnk = rnk + 1
+                        searchStart = hit + 1
                         Continue While
                     End If
                 Else
@@ -176,23 +176,23 @@ Partial Public Class Form1
                 End If
             Else
                 ' This branch runs only when first and middle are both Nothing. If last is Nothing
-                ' too, IndexOf finds the first entry with no last name, rec3 is False, and the
+                ' too, IndexOf finds the first entry with no last name, hasLast is False, and the
                 ' loop exits with res still Nothing.
-                rnk = Array.IndexOf(outlookLastNames, last, srnk)
-                If rnk > -1 Then
-                    If (outlookFirstNames(rnk) Is Nothing) And (outlookMiddleNames(rnk) Is Nothing) Then
-                        If rec3 = True Then
-                            If outlookLastNames(rnk) = last Then
+                hit = Array.IndexOf(outlookLastNames, last, searchStart)
+                If hit > -1 Then
+                    If (outlookFirstNames(hit) Is Nothing) And (outlookMiddleNames(hit) Is Nothing) Then
+                        If hasLast = True Then
+                            If outlookLastNames(hit) = last Then
                                 ev = True
-                                res = ns.GetItemFromID(outlookEntryIds(rnk))
+                                res = ns.GetItemFromID(outlookEntryIds(hit))
                             Else
-                                srnk = rnk + 1
+                                searchStart = hit + 1
                                 Continue While
                             End If
                         End If
                         Exit While
                     Else
-                        srnk = rnk + 1
+                        searchStart = hit + 1
                         Continue While
                     End If
                 Else

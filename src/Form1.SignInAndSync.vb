@@ -32,7 +32,7 @@ Partial Public Class Form1
 
         Dim login As Contact_Sync_Login = My.Forms.Contact_Sync_Login
         login.gcode = ""
-        login.psc = 1
+        login.signInClicks = 1
         login.Timer1.Enabled = True
         login.Show()
         login.WebBrowser1.Navigate(authorizationUrl)
